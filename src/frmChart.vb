@@ -93,7 +93,7 @@ L1:
         oMsg.Subject = mailSub
         oMsg.Body = mailBody
         oMsg.Attachments.Add(New Attachment(lsOutFile))
-        oSmtp.Host = "msr.hinet.net"
+        oSmtp.Host = If(getIni("SMTPHost") = "", "msr.hinet.net", getIni("SMTPHost"))
         oSmtp.Port = 25
         oSmtp.UseDefaultCredentials = False
         oSmtp.Credentials = New NetworkCredential("mailer@mail.example", "<SMTP_PASSWORD>")
@@ -114,6 +114,10 @@ L1:
         ErrorProc("cmdSendMail_Click")
         Resume Next
 
+    End Sub
+
+    Private Sub cmdSaveExcel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdSaveExcel.Click
+        SaveToFile(AddBackslash(getIni("FilePath"), "\") & FileName)
     End Sub
 
     Private Sub cmdExit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdExit.Click

@@ -544,7 +544,7 @@ errHandle:
         On Error GoTo errHandle
         ' Nothing is printed if the selection is cancelled.
         If fmMenuItem.ShowSelect(sNo, sName) = False Then Exit Sub
-        PrintItemTime(sNo)
+        PrintItemTime(sName)
 exitHandle:
         On Error Resume Next
         Exit Sub

@@ -112,7 +112,7 @@ Partial Public Class frmMain
             While Not rs1.EOF
                 sC = CStr(rs1("TypeNo") & "")
                 sT = CStr(rs1("TypeName") & "")
-                goFC.SQL = " select itemName , price1 from menuitem where typeno = " + sC +
+                goFC.SQL = " select itemName , itemno , price1 from menuitem where typeno = " + sC +
                                 " and itemno < 900 and price1 > 0 " +
                                 " order by itemno "
                 rs2 = goFC.Execute

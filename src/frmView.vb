@@ -108,7 +108,7 @@ L1:     ErrorProc("SaveToFile") : Resume L0
         mail.Subject = subject
         mail.Body = msg
         mail.Attachments.Add(New System.Net.Mail.Attachment(filename))
-        smtp.Host = "msr.hinet.net"
+        smtp.Host = If(getIni("SMTPHost") = "", "msr.hinet.net", getIni("SMTPHost"))
         smtp.Port = 25
         smtp.UseDefaultCredentials = False
         smtp.Credentials = New System.Net.NetworkCredential("reports@mailer.example", "<SMTP_PASSWORD>")

@@ -1,0 +1,35 @@
+Imports System.IO
+Imports System.Net
+
+Public Module bmFTP
+    ''' <summary>
+    ''' Downloads psFile from the FTP server of the INI's [FTP] section (Host, Port, User,
+    ''' Password, Folder) into App.Path. The old file is replaced only after the whole download
+    ''' has arrived.
+    ''' </summary>
+    Public Function FTPUpdateProg(ByVal psFile As String, ByVal pbShowMsg As Boolean) As Boolean
+        Dim lsTemp As String = Path.GetTempFileName()
+        Dim lsMsg As String
+        Dim lbOK As Boolean = False
+        Try
+            Dim lsUri As String = "ftp://" & getIni("FTP", "Host") & ":" & If(getIni("FTP", "Port") = "", "21", getIni("FTP", "Port")) & "/"
+            If getIni("FTP", "Folder") <> "" Then lsUri &= getIni("FTP", "Folder").Trim("/"c) & "/"
+            Dim lRequest As FtpWebRequest = WebRequest.Create(lsUri & psFile)
+            lRequest.Method = WebRequestMethods.Ftp.DownloadFile
+            lRequest.Credentials = New NetworkCredential(getIni("FTP", "User"), getIni("FTP", "Password"))
+            lRequest.Timeout = 30000
+            Using lResponse = lRequest.GetResponse(), lStream = lResponse.GetResponseStream(), lOut = File.Create(lsTemp)
+                lStream.CopyTo(lOut)
+            End Using
+            File.Copy(lsTemp, App.Path & "\" & psFile, True)
+            lsMsg = _T("程式更新完成:", "") & psFile
+            lbOK = True
+        Catch ex As Exception
+            lsMsg = _T("程式更新失敗:", "") & ex.Message
+        End Try
+        File.Delete(lsTemp)
+        WriteLog(lsMsg)
+        If pbShowMsg Then frmMsg.ShowMsg(lsMsg)
+        Return lbOK
+    End Function
+End Module
