@@ -3,7 +3,7 @@ Partial Public Class frmDate
 
     Public Function PickDate(ByVal psDateB As String, ByVal psDateE As String) As Boolean
         If IsDate(psDateB) Then
-            MonthCalendar1.SetDate(CDate(psDateB))
+            MonthCalendar1.SetDate(CVDate(psDateB))
         Else
             MonthCalendar1.SetDate(Date.Today)
         End If
