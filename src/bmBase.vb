@@ -165,6 +165,12 @@ Public Module bmBase
 
     ''' <summary>Opens the document with the desktop's opener for its type.</summary>
     Public Sub StartDoc(ByVal psFile As String, ByVal piStyle As Integer)
+        ' Mono 6.6 and later no longer hand a document to xdg-open on shell execute (mono/mono#17204),
+        ' so on Unix xdg-open (found on PATH) gets it directly, with the path's "\" turned to "/".
+        If Path.DirectorySeparatorChar = "/"c Then
+            Process.Start(New ProcessStartInfo("xdg-open", """" & psFile.Replace("\"c, "/"c) & """") With {.UseShellExecute = False})
+            Exit Sub
+        End If
         Process.Start(New ProcessStartInfo(psFile) With {.UseShellExecute = True})
     End Sub
 #End Region

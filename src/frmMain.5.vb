@@ -78,7 +78,7 @@ Partial Public Class frmMain
                     If chkNoCalcByZero.Checked Then
                         vSQL = vSQL & " And Price1 <> 0 "
                     End If
-                    vSQL = vSQL & "Order by TypeNo , ItemNo "
+                    vSQL = vSQL & " Order by TypeNo , ItemNo "
                     Dim rs_1 As FitsRS = goFC.Execute(vSQL, 0)
 
                     SavTName = ""

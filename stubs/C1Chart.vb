@@ -150,10 +150,12 @@ Namespace C1.Win.C1Chart
         ' Draws the chart at the control's size (640x480 when it has none) and saves it in the given format.
         Public Sub SaveImage(ByVal fileName As String, ByVal format As ImageFormat)
             Dim sz = If(Width < 1 OrElse Height < 1, New Size(640, 480), Size)
-            Using bmp As New Bitmap(sz.Width, sz.Height), g = Graphics.FromImage(bmp)
+            ' Saved through a managed stream: libgdiplus would take a path with \ as one file name,
+            ' while Mono's file classes map it (MONO_IOMAP=all).
+            Using bmp As New Bitmap(sz.Width, sz.Height), g = Graphics.FromImage(bmp), fs As New IO.FileStream(fileName, IO.FileMode.Create)
                 g.Clear(Color.White)
                 MakePane(g, sz).Draw(g)
-                bmp.Save(fileName, format)
+                bmp.Save(fs, format)
             End Using
         End Sub
 

@@ -124,10 +124,13 @@ Err_1:
         ' "DATABASE=bhq;" with DBName "S01" becomes "DATABASE=S01;".
         lsCNT = Replace(lsCNT, "=bhq", "=BHQ")
         lsCNT = Replace(lsCNT, "=BHQ", "=" & pStore.DBName)
-        ' goFC is replaced even when the open fails. gStoreID changes only on success.
-        goFC = New FitsConnection(lsCNT)
-        If goFC.IsOpen Then gStoreID = pStore.StroeID
-        lbReturn = goFC.IsOpen = True
+        ' goFC and gStoreID change only on success, so a store that can't be opened keeps the current one.
+        Dim lFC As New FitsConnection(lsCNT)
+        If lFC.IsOpen Then
+            goFC = lFC
+            gStoreID = pStore.StroeID
+        End If
+        lbReturn = lFC.IsOpen
 Exit_1:
         On Error GoTo 0
         Return lbReturn

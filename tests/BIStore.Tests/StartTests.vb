@@ -45,4 +45,22 @@ Public Class StartTests
         Assert.Equal("A", f.lblProgID.Text)
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub NoIniBesideProgram_SaysSoAndEnds()
+        Dim lProgram = StartProgram(Nothing)
+        Assert.True(AnswerWindow("BIStore"))
+        Assert.True(lProgram.WaitForExit(20000))
+        Assert.False(IO.File.Exists(IO.Path.Combine(lProgram.StartInfo.WorkingDirectory, "BIStore.log")))
+    End Sub
+
+    <Fact>
+    Public Sub StoreDatabaseUnreachable_SaysSoAndEnds()
+        Dim lProgram = StartProgram("[PARAM]" & vbLf & "GCNT=" & DbT01.Replace("DATABASE=T01", "DATABASE=NOSUCHSTORE") & vbLf)
+        Assert.True(AnswerWindow("訊息"))
+        Assert.True(lProgram.WaitForExit(20000))
+        Dim lsLog = IO.File.ReadAllText(IO.Path.Combine(lProgram.StartInfo.WorkingDirectory, "BIStore.log"))
+        Assert.Contains("NOSUCHSTORE", lsLog)
+        Assert.DoesNotContain("Init OK", lsLog)
+    End Sub
 End Class

@@ -71,6 +71,29 @@ Public Module TestEnv
         Return lFound
     End Function
 
+    ''' <summary>
+    ''' Copies the program into a fresh folder with psIni as its BIStore.ini (none when Nothing) and
+    ''' starts it there as its users do: MONO_IOMAP=all mono BIStore.exe [args].
+    ''' </summary>
+    Public Function StartProgram(ByVal psIni As String, Optional ByVal psArgs As String = "") As Process
+        Dim lsDir As String = Path.Combine(Path.GetTempPath(), "bistore-run-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(lsDir)
+        For Each lsFile In Directory.GetFiles(ExeDir)
+            If lsFile.EndsWith(".dll") OrElse lsFile.EndsWith("BIStore.exe") Then File.Copy(lsFile, Path.Combine(lsDir, Path.GetFileName(lsFile)))
+        Next
+        If psIni IsNot Nothing Then File.WriteAllText(Path.Combine(lsDir, "BIStore.ini"), psIni)
+        Dim lInfo As New ProcessStartInfo("mono", "BIStore.exe " & psArgs) With {.WorkingDirectory = lsDir, .UseShellExecute = False}
+        lInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(lInfo)
+    End Function
+
+    ''' <summary>Waits for a window with this title and presses Enter in it, as a user answers a message.</summary>
+    Public Function AnswerWindow(ByVal psTitle As String) As Boolean
+        Dim lXdo As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool search --sync --onlyvisible --name ^" & psTitle & "$ windowfocus --sync key Return") With {.UseShellExecute = False})
+        lXdo.WaitForExit()
+        Return lXdo.ExitCode = 0
+    End Function
+
     ''' <summary>A main window as the program shows it after its start.</summary>
     Public Function ShowMain() As frmMain
         Dim lForm As New frmMain
