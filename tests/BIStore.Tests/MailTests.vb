@@ -136,32 +136,15 @@ Public Class MailTests
     End Sub
 
     ''' <summary>
-    ''' BIStore.exe in a folder of its own, as a separate process: the unattended run ends with End.
-    ''' USER is made unique because a single-instance program hands its command line to a running
-    ''' instance of the same build and user (Mono names the pipe after both).
+    ''' The unattended run ends with End, so it runs as a separate process.
     ''' </summary>
     <Fact>
     Public Sub Unattended_SavesReportMailsItAndEnds()
-        Reset()
+        Reset("SMTPHost=127.0.0.1")
         Sql(Day2)
-        Dim lsDir = Path.Combine(Path.GetTempPath(), "bistore-run-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(lsDir)
-        Dim lsBin = Path.GetDirectoryName(New Uri(GetType(bmBase).Assembly.CodeBase).LocalPath) ' not the shadow copy
-        For Each ls In Directory.GetFiles(lsBin, "*.dll").Concat({Path.Combine(lsBin, "BIStore.exe")})
-            File.Copy(ls, Path.Combine(lsDir, Path.GetFileName(ls)))
-        Next
-        File.WriteAllText(Path.Combine(lsDir, "BIStore.ini"), "[PARAM]" & vbLf & "GCNT=" & DbT01 & vbLf & "FilePath=" & lsDir & vbLf &
-                          "SMTPHost=127.0.0.1" & vbLf & "DateSep=-" & vbLf & "DefCostRate=30" & vbLf & "SPRate=100" & vbLf)
         Using lSink As New SmtpSink
-            Dim lInfo As New ProcessStartInfo("mono", "BIStore.exe ""cmdPrint_A#2026-11-01#2026-11-02#A#N#daily.xls#a@x.example,b@y.example""") With {
-                .WorkingDirectory = lsDir, .UseShellExecute = False}
-            lInfo.EnvironmentVariables("MONO_IOMAP") = "all"
-            lInfo.EnvironmentVariables("USER") = "bistore" & Guid.NewGuid.ToString("N")
-            Using lProc = Process.Start(lInfo)
-                If Not lProc.WaitForExit(90000) Then lProc.Kill()
-                Assert.True(lProc.HasExited AndAlso lProc.ExitCode = 0, "no clean end; see " & lsDir & "/BIStore.log")
-            End Using
-            AssertXls(File.ReadAllBytes(Path.Combine(lsDir, "daily.xls")), "營業日報表")
+            RunUnattended("cmdPrint_A#2026-11-01#2026-11-02#A#N#daily.xls#a@x.example,b@y.example")
+            AssertXls(File.ReadAllBytes(Path.Combine(TestDir, "daily.xls")), "營業日報表")
             Dim m = lSink.OnlyMail()
             Assert.Equal({"a@x.example", "b@y.example"}, m.Rcpt)
             Assert.Equal(Today.ToString("yyyy-MM-dd") & " 營業日報表", m.Subject)

@@ -58,18 +58,9 @@ Public Class ReportTests
     End Function
 
     ''' <summary>Runs the program from TestDir (its INI and FilePath) with one unattended job and returns the sheet it saved.</summary>
-    Private Shared Function RunUnattended(ByVal psJob As String, ByVal psFile As String) As ISheet
-        ' The program's build folder itself: xunit may run a shadow copy of BIStore.exe alone.
-        For Each lsFile In Directory.GetFiles(Path.GetDirectoryName(New Uri(GetType(bmBase).Assembly.CodeBase).LocalPath))
-            If lsFile.EndsWith(".dll") OrElse lsFile.EndsWith("BIStore.exe") Then File.Copy(lsFile, Path.Combine(TestDir, Path.GetFileName(lsFile)), True)
-        Next
-        Dim lInfo As New ProcessStartInfo("mono", "BIStore.exe """ & psJob & """") With {.WorkingDirectory = TestDir, .UseShellExecute = False}
-        lInfo.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using lProc = Process.Start(lInfo)
-            If Not lProc.WaitForExit(60000) Then lProc.Kill()
-            Assert.True(lProc.HasExited AndAlso lProc.ExitCode = 0, "unattended run did not end: " & psJob)
-        End Using
-        Assert.True(File.Exists(Path.Combine(TestDir, psFile)), psFile & " not saved; the program is single-instance: is another BIStore.exe running?")
+    Private Shared Function RunJob(ByVal psJob As String, ByVal psFile As String) As ISheet
+        RunUnattended(psJob)
+        Assert.True(File.Exists(Path.Combine(TestDir, psFile)), psFile & " not saved")
         Using lStream = File.OpenRead(Path.Combine(TestDir, psFile))
             Return New HSSFWorkbook(lStream).GetSheetAt(0)
         End Using
@@ -270,7 +261,7 @@ Public Class ReportTests
         Sql("insert into xxcode values ('PayType', '1', '信用卡')",
             "insert into m_check (opdate, checkno, checktime, custtotal, checkamt, orderamt, discount, markdown) values ('2026-11-02', 'C1', '12:00:00', 3, 1000, 920, 30, 50)",
             "insert into m_pay values ('2026-11-02', 'C1', '', 400), ('2026-11-02', 'C1', '1', 600)")
-        Dim s = RunUnattended("cmdPrint_A#2026-11-01#2026-11-02#A#N#daily.xls#", "daily.xls")
+        Dim s = RunJob("cmdPrint_A#2026-11-01#2026-11-02#A#N#daily.xls#", "daily.xls")
         Assert.Equal("|營業日報表", XlsRow(s, 0, 2))
         Assert.Equal("日期|客數|銷售總額|折價|折扣|營業淨額|預收|扣抵|溢收|結帳額|現金|信用卡", XlsRow(s, 2, 12))
         Assert.Equal("2026-11-02(一)|3|1000|50|30|920|0|0|0|1000|400|600", XlsRow(s, 4, 12))
@@ -296,13 +287,13 @@ Public Class ReportTests
         SeedMonths()
         ' Holiday.txt is read from App.Path, the program's folder (under xunit the runner's own), so the program runs from TestDir.
         File.WriteAllText(Path.Combine(TestDir, "Holiday.txt"), "2026-11-02" & vbCrLf & "2026-10-13" & vbCrLf)
-        Dim s = RunUnattended("cmdPrint_E#2026-10-15#2026-11-03#A#N#e.xls#", "e.xls")
+        Dim s = RunJob("cmdPrint_E#2026-10-15#2026-11-03#A#N#e.xls#", "e.xls")
         Assert.Equal({"假日", "平日"}, {XlsRow(s, 6, 1), XlsRow(s, 11, 1)})
         Assert.Equal("10月|1000||4||1||1000||1||4|", XlsRow(s, 8, 13))
         Assert.Equal("11月|2000|100%|9|125%|1|0%|2000|100%|2|100%|9|125%", XlsRow(s, 9, 13))
         Assert.Equal("10月|600||2||1||600||1||2|", XlsRow(s, 13, 13))
         Assert.Equal("11月|0|-100%|0|-100%|0|-100%||-100%|1|0%||-100%", XlsRow(s, 14, 13))
-        s = RunUnattended("cmdPrint_F#2026-10-15#2026-11-03#A#N#f.xls#", "f.xls")
+        s = RunJob("cmdPrint_F#2026-10-15#2026-11-03#A#N#f.xls#", "f.xls")
         Assert.Equal("11月|2000|100%|9|125%|222.22|-11.11%|1|0%|2000|100%", XlsRow(s, 9, 11))
         Assert.Equal("11月|0|-100%|0|-100%||-100%|0|-100%||-100%", XlsRow(s, 14, 11))
     End Sub

@@ -48,18 +48,24 @@ Public Class StartTests
 
     <Fact>
     Public Sub NoIniBesideProgram_SaysSoAndEnds()
-        Dim lProgram = StartProgram(Nothing)
-        Assert.True(AnswerWindow("BIStore"))
+        Reset()
+        IO.File.Delete(IO.Path.Combine(TestDir, "BIStore.ini"))
+        Dim lsBefore = XWindows("OK")
+        Dim lProgram = StartProgram()
+        Assert.True(ClickNewWindow("OK", lsBefore))
         Assert.True(lProgram.WaitForExit(20000))
-        Assert.False(IO.File.Exists(IO.Path.Combine(lProgram.StartInfo.WorkingDirectory, "BIStore.log")))
+        Assert.False(IO.File.Exists(IO.Path.Combine(TestDir, "BIStore.log")))
     End Sub
 
     <Fact>
     Public Sub StoreDatabaseUnreachable_SaysSoAndEnds()
-        Dim lProgram = StartProgram("[PARAM]" & vbLf & "GCNT=" & DbT01.Replace("DATABASE=T01", "DATABASE=NOSUCHSTORE") & vbLf)
-        Assert.True(AnswerWindow("訊息"))
+        Reset()
+        IO.File.WriteAllText(IO.Path.Combine(TestDir, "BIStore.ini"), "[PARAM]" & vbLf & "GCNT=" & DbT01.Replace("DATABASE=T01", "DATABASE=NOSUCHSTORE") & vbLf)
+        Dim lsBefore = XWindows("確定")
+        Dim lProgram = StartProgram()
+        Assert.True(ClickNewWindow("確定", lsBefore))
         Assert.True(lProgram.WaitForExit(20000))
-        Dim lsLog = IO.File.ReadAllText(IO.Path.Combine(lProgram.StartInfo.WorkingDirectory, "BIStore.log"))
+        Dim lsLog = IO.File.ReadAllText(IO.Path.Combine(TestDir, "BIStore.log"))
         Assert.Contains("NOSUCHSTORE", lsLog)
         Assert.DoesNotContain("Init OK", lsLog)
     End Sub

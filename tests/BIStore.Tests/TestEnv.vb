@@ -10,7 +10,8 @@ Imports BIStore
 Public Module TestEnv
     Public Const DbT01 As String = "DRIVER={PostgreSQL Unicode};DATABASE=T01;SERVER=127.0.0.1;PORT=5432;UID=IDSA;PWD=<DB_PASSWORD>;"
     Public Const DbBHQ As String = "DRIVER={PostgreSQL Unicode};DATABASE=BHQ;SERVER=127.0.0.1;PORT=5432;UID=IDSA;PWD=<DB_PASSWORD>;"
-    Public ReadOnly ExeDir As String = Path.GetDirectoryName(GetType(bmBase).Assembly.Location)
+    ' The build folder itself: xunit runs a shadow copy of BIStore.exe alone.
+    Public ReadOnly BinDir As String = Path.GetDirectoryName(New Uri(GetType(bmBase).Assembly.CodeBase).LocalPath)
     Public TestDir As String
 
     Friend ReadOnly Property MyApp As Global.BIStore.My.MyApplication
@@ -72,26 +73,51 @@ Public Module TestEnv
     End Function
 
     ''' <summary>
-    ''' Copies the program into a fresh folder with psIni as its BIStore.ini (none when Nothing) and
-    ''' starts it there as its users do: MONO_IOMAP=all mono BIStore.exe [args].
+    ''' Copies the program beside TestDir's INI and starts it there as its users do:
+    ''' MONO_IOMAP=all mono BIStore.exe [args]. USER is made unique because the single-instance
+    ''' program hands its command line to a running copy of the same build and user.
     ''' </summary>
-    Public Function StartProgram(ByVal psIni As String, Optional ByVal psArgs As String = "") As Process
-        Dim lsDir As String = Path.Combine(Path.GetTempPath(), "bistore-run-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(lsDir)
-        For Each lsFile In Directory.GetFiles(ExeDir)
-            If lsFile.EndsWith(".dll") OrElse lsFile.EndsWith("BIStore.exe") Then File.Copy(lsFile, Path.Combine(lsDir, Path.GetFileName(lsFile)))
+    Public Function StartProgram(Optional ByVal psArgs As String = "") As Process
+        For Each lsFile In Directory.GetFiles(BinDir)
+            If lsFile.EndsWith(".dll") OrElse lsFile.EndsWith("BIStore.exe") Then File.Copy(lsFile, Path.Combine(TestDir, Path.GetFileName(lsFile)), True)
         Next
-        If psIni IsNot Nothing Then File.WriteAllText(Path.Combine(lsDir, "BIStore.ini"), psIni)
-        Dim lInfo As New ProcessStartInfo("mono", "BIStore.exe " & psArgs) With {.WorkingDirectory = lsDir, .UseShellExecute = False}
+        Dim lInfo As New ProcessStartInfo("mono", "BIStore.exe" & If(psArgs = "", "", " """ & psArgs & """")) With {.WorkingDirectory = TestDir, .UseShellExecute = False}
         lInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        lInfo.EnvironmentVariables("USER") = "bistore" & Guid.NewGuid.ToString("N")
         Return Process.Start(lInfo)
     End Function
 
-    ''' <summary>Waits for a window with this title and presses Enter in it, as a user answers a message.</summary>
-    Public Function AnswerWindow(ByVal psTitle As String) As Boolean
-        Dim lXdo As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool search --sync --onlyvisible --name ^" & psTitle & "$ windowfocus --sync key Return") With {.UseShellExecute = False})
-        lXdo.WaitForExit()
-        Return lXdo.ExitCode = 0
+    ''' <summary>Runs the program with one unattended job and waits for its end.</summary>
+    Public Sub RunUnattended(ByVal psJob As String)
+        Using lProc = StartProgram(psJob)
+            If Not lProc.WaitForExit(90000) Then lProc.Kill()
+            Assert.True(lProc.HasExited AndAlso lProc.ExitCode = 0, "unattended run did not end: " & psJob)
+        End Using
+    End Sub
+
+    Public Function Sh(ByVal psScript As String) As String
+        Dim lProc = Process.Start(New ProcessStartInfo("sh", "-c '" & psScript.Replace("'", "'\''") & "'") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim ls = lProc.StandardOutput.ReadToEnd()
+        lProc.WaitForExit()
+        Return ls
+    End Function
+
+    ''' <summary>The X windows named psName: under Mono each control is one, named by its text.</summary>
+    Public Function XWindows(ByVal psName As String) As String()
+        Return Sh("for w in $(xdotool search --name .); do [ ""$(xdotool getwindowname $w)"" = """ & psName & """ ] && echo $w; done").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    ''' <summary>Waits for a window named psName that is not among psBefore and clicks it, as a user presses a button.</summary>
+    Public Function ClickNewWindow(ByVal psName As String, ByVal psBefore() As String) As Boolean
+        For i = 1 To 120
+            Dim lsWindow = XWindows(psName).Except(psBefore).FirstOrDefault
+            If lsWindow IsNot Nothing Then
+                Sh("xdotool mousemove --window " & lsWindow & " 10 10 click 1")
+                Return True
+            End If
+            Threading.Thread.Sleep(250)
+        Next
+        Return False
     End Function
 
     ''' <summary>A main window as the program shows it after its start.</summary>
