@@ -89,6 +89,41 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub ReportWindow_SaveExcelThroughDialogThenClose()
+        Reset()
+        SeedChecks()
+        Dim f = OpenMain("2026-11-02", "2026-11-02")
+        Dim lsFile = Path.Combine(TestDir, "saved.xls")
+        Dim lbClosed As Boolean
+        WithForm(Of frmView)(Sub() f.cmdPrint_A.PerformClick(),
+                             Sub(v)
+                                 ' The user types a file name in Mono's save dialog and presses its Save button.
+                                 Dim lDialog As FileDialog = v.SaveFileDialog1
+                                 Dim lFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                                 Dim lTimer As New Timer With {.Interval = 200}
+                                 AddHandler lTimer.Tick, Sub()
+                                                             Dim lName As ComboBox = GetType(FileDialog).GetField("fileNameComboBox", lFlags).GetValue(lDialog)
+                                                             If lName Is Nothing OrElse Not lName.Visible Then Exit Sub
+                                                             lTimer.Stop()
+                                                             lName.Text = lsFile
+                                                             CType(GetType(FileDialog).GetField("openSaveButton", lFlags).GetValue(lDialog), Button).PerformClick()
+                                                         End Sub
+                                 lTimer.Start()
+                                 v.cmdSaveExcel.PerformClick()
+                                 lTimer.Stop()
+                                 Assert.Equal("已存檔:" & lsFile, v.lblMsg.Text)
+                                 v.cmdExit.PerformClick()
+                                 lbClosed = Not v.Visible
+                             End Sub)
+        Assert.True(lbClosed)
+        Using lStream = File.OpenRead(lsFile)
+            Dim s = New HSSFWorkbook(lStream).GetSheetAt(0)
+            Assert.Equal("2026-11-02(一)|9|1900", XlsRow(s, 3, 3))
+        End Using
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub ItemsByDay_RankedByAmountWithDayColumnsAndTotals()
         Reset()
         SeedMenu()
