@@ -23,12 +23,16 @@ Public Class ChartTests
         Dim f = ChartPage()
         f.txtDateB.Text = "2026-10-31" : f.txtDateE.Text = "2026-11-03"
         Dim lsFile As String = Nothing
+        Dim lbClosed As Boolean
         Dim c = WithForm(Of frmChart)(Sub() f.cmdChartBI.PerformClick(),
                                       Sub(v)
                                           lsFile = Path.Combine(TestDir, v.FileName)
                                           v.cmdSaveExcel.PerformClick()
+                                          v.cmdExit.PerformClick()
+                                          lbClosed = Not v.Visible
                                       End Sub)
         Assert.NotNull(c)
+        Assert.True(lbClosed)
         Dim g = c.C1Chart1.ChartGroups
         Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, g(0).ChartType)
         Assert.Equal({"31", "1", "2", "3"}, Enumerable.Range(0, 4).Select(Function(i) CStr(g(0).ChartData.SeriesList(0).X(i))).ToArray())
