@@ -246,16 +246,7 @@ Public Class SettingsTests
     End Function
 
     <Fact>
-    Public Sub MonthButtons_MoveToWholePreviousAndNextMonth()
-        Reset()
-        Dim f = ShowMain()
-        Assert.Equal("2026-04-01..2026-04-30", MonthButton(f, "2026-05-20", f.cmdLeft))
-        Assert.Equal("2026-06-01..2026-06-30", MonthButton(f, "2026-05-20", f.cmdRight))
-        f.Close()
-    End Sub
-
-    <Fact>
-    Public Sub MonthButtons_AcrossYearEndAndIntoShortAndLongMonths()
+    Public Sub MonthButtons_MoveToWholePreviousOrNextMonthAcrossYearEndAndShortMonths()
         Reset()
         Dim f = ShowMain()
         Assert.Equal("2025-12-01..2025-12-31", MonthButton(f, "2026-01-31", f.cmdLeft))
