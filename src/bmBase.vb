@@ -23,8 +23,10 @@ Public Module bmBase
         msIniFile = gReportPath & "\" & psIni
         gLOGFile = gReportPath & "\" & EXEName & ".log"
         LLID = getIni("LLID")
-        If getIni("AmtFmt") <> "" Then gAmtFmt = getIni("AmtFmt")
-        If getIni("DateSep") <> "" Then gDateSep = getIni("DateSep")
+        Dim lsValue As String = getIni("AmtFmt")
+        If lsValue <> "" Then gAmtFmt = lsValue
+        lsValue = getIni("DateSep")
+        If lsValue <> "" Then gDateSep = lsValue
         gCalendar = "yyyy" & gDateSep & "MM" & gDateSep & "dd"
     End Sub
 

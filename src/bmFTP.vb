@@ -12,8 +12,9 @@ Public Module bmFTP
         Dim lsMsg As String
         Dim lbOK As Boolean = False
         Try
-            Dim lsUri As String = "ftp://" & getIni("FTP", "Host") & ":" & If(getIni("FTP", "Port") = "", "21", getIni("FTP", "Port")) & "/"
-            If getIni("FTP", "Folder") <> "" Then lsUri &= getIni("FTP", "Folder").Trim("/"c) & "/"
+            Dim lsPort As String = getIni("FTP", "Port"), lsFolder As String = getIni("FTP", "Folder").Trim("/"c)
+            Dim lsUri As String = "ftp://" & getIni("FTP", "Host") & ":" & If(lsPort = "", "21", lsPort) & "/"
+            If lsFolder <> "" Then lsUri &= lsFolder & "/"
             Dim lRequest As FtpWebRequest = WebRequest.Create(lsUri & psFile)
             lRequest.Method = WebRequestMethods.Ftp.DownloadFile
             lRequest.Credentials = New NetworkCredential(getIni("FTP", "User"), getIni("FTP", "Password"))
