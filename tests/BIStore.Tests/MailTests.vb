@@ -83,13 +83,6 @@ Public Class MailTests
         End Sub
     End Class
 
-    ''' <summary>Runs pAction, closing the error message (frmMsg) that a failed send shows; returns its text.</summary>
-    Private Shared Function ErrorShown(ByVal pAction As Action) As String
-        Dim ls As String = Nothing
-        WithForm(Of frmMsg)(pAction, Sub(m) ls = m.lblMsg.Text)
-        Return ls
-    End Function
-
     Private Shared Sub AssertXls(ByVal pFile As Byte(), ByVal psTitle As String)
         Dim lBook As New NPOI.HSSF.UserModel.HSSFWorkbook(New MemoryStream(pFile))
         Assert.Equal(psTitle, lBook.GetSheetAt(0).GetRow(0).GetCell(1).StringCellValue)
@@ -104,7 +97,7 @@ Public Class MailTests
         Dim f = ShowMain()
         f.txtDateB.Text = "2026-11-01" : f.txtDateE.Text = "2026-11-02"
         Using lSink As New SmtpSink
-            Assert.Null(ErrorShown(Sub() Assert.NotNull(WithForm(Of frmView)(Sub() f.cmdPrint_A.PerformClick(), Sub(v) v.cmdSendMail.PerformClick()))))
+            NoError(Sub() Assert.NotNull(WithForm(Of frmView)(Sub() f.cmdPrint_A.PerformClick(), Sub(v) v.cmdSendMail.PerformClick())))
             Dim m = lSink.OnlyMail()
             Assert.Equal({"a@x.example", "b@y.example"}, m.Rcpt)
             Assert.Equal(Today.ToString("yyyy-MM-dd") & " 營業日報表", m.Subject)
@@ -123,7 +116,7 @@ Public Class MailTests
         f.txtDateB.Text = "2026-11-01" : f.txtDateE.Text = "2026-11-02"
         f.tabPage.SelectedTab = f.pagChart
         Using lSink As New SmtpSink
-            Assert.Null(ErrorShown(Sub() Assert.NotNull(WithForm(Of frmChart)(Sub() f.cmdChartBI.PerformClick(), Sub(v) v.cmdSendMail.PerformClick()))))
+            NoError(Sub() Assert.NotNull(WithForm(Of frmChart)(Sub() f.cmdChartBI.PerformClick(), Sub(v) v.cmdSendMail.PerformClick())))
             Dim m = lSink.OnlyMail()
             Assert.Equal({"c@z.example", "d@z.example"}, m.Rcpt)
             Assert.Equal(Today.ToString("yyyy-MM-dd") & " 圖形預覽", m.Subject)

@@ -38,13 +38,6 @@ Public Class ReportTests
         Return f
     End Function
 
-    ''' <summary>Runs pAction; an error that the code shows in frmMsg fails the test instead of leaving it waiting.</summary>
-    Private Shared Sub NoError(ByVal pAction As Action)
-        Dim lsError As String = Nothing
-        WithForm(Of frmMsg)(pAction, Sub(m) lsError = m.lblMsg.Text)
-        Assert.Null(lsError)
-    End Sub
-
     ''' <summary>The grid of the report that the button opens, read through TestEnv.Report.</summary>
     Private Shared Function Rpt(ByVal pButton As Button) As C1FlexGridClassic
         Dim g As C1FlexGridClassic = Nothing

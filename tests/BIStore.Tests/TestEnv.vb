@@ -120,6 +120,13 @@ Public Module TestEnv
         Return False
     End Function
 
+    ''' <summary>Runs pAction; an error that the code shows in frmMsg fails the test instead of leaving it waiting.</summary>
+    Public Sub NoError(ByVal pAction As Action)
+        Dim lsError As String = Nothing
+        WithForm(Of frmMsg)(pAction, Sub(m) lsError = m.lblMsg.Text)
+        Assert.Null(lsError)
+    End Sub
+
     ''' <summary>A main window as the program shows it after its start.</summary>
     Public Function ShowMain() As frmMain
         Dim lForm As New frmMain
