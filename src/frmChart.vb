@@ -121,7 +121,7 @@ L1:
     End Sub
 
     Private Sub cmdExit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdExit.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Public Sub New()

@@ -24,7 +24,7 @@ L0:     On Error Resume Next
 L1:     ErrorProc("ShowForm") : Resume L0
     End Sub
     Private Sub cmdExit_Click(sender As System.Object, e As System.EventArgs) Handles cmdExit.Click
-        Me.Hide()
+        Me.Close()
     End Sub
     Private Sub InitForm()
         fgRpt.Cols = 20 : fgRpt.Rows = 0 : fgRpt.FixedRows = 0 : fgRpt.FixedCols = 0

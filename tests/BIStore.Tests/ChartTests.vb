@@ -33,6 +33,7 @@ Public Class ChartTests
                                       End Sub)
         Assert.NotNull(c)
         Assert.True(lbClosed)
+        Assert.True(f.Enabled, "main window left disabled after 關閉")
         Dim g = c.C1Chart1.ChartGroups
         Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, g(0).ChartType)
         Assert.Equal({"31", "1", "2", "3"}, Enumerable.Range(0, 4).Select(Function(i) CStr(g(0).ChartData.SeriesList(0).X(i))).ToArray())

@@ -109,6 +109,7 @@ Public Class ReportTests
                                  lbClosed = Not v.Visible
                              End Sub)
         Assert.True(lbClosed)
+        Assert.True(f.Enabled, "main window left disabled after 關閉")
         Using lStream = File.OpenRead(lsFile)
             Dim s = New HSSFWorkbook(lStream).GetSheetAt(0)
             Assert.Equal("2026-11-02(一)|9|1900", XlsRow(s, 3, 3))

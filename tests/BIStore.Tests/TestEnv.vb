@@ -48,7 +48,7 @@ Public Module TestEnv
 
     ''' <summary>
     ''' Runs pAction; the first form of type T that it shows is handed to pInspect (when given),
-    ''' then closed. Returns that form, or Nothing when none was shown.
+    ''' then closed if it is still shown. Returns that form, or Nothing when none was shown.
     ''' </summary>
     Public Function WithForm(Of T As Form)(ByVal pAction As Action, Optional ByVal pInspect As Action(Of T) = Nothing) As T
         Dim lFound As T = Nothing
@@ -58,7 +58,7 @@ Public Module TestEnv
                                         If TypeOf lForm Is T AndAlso lForm.Visible AndAlso lFound Is Nothing Then
                                             lFound = lForm
                                             If pInspect IsNot Nothing Then pInspect(lForm)
-                                            lForm.Close()
+                                            If lForm.Visible Then lForm.Close()
                                             Exit For
                                         End If
                                     Next
