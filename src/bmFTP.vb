@@ -4,8 +4,9 @@ Imports System.Net
 Public Module bmFTP
     ''' <summary>
     ''' Downloads psFile from the FTP server of the INI's [FTP] section (Host, Port, User,
-    ''' Password, Folder) into App.Path. The old file is replaced only after the whole download
-    ''' has arrived.
+    ''' Password, Folder) into App.Path, in place of the file there whose name matches psFile
+    ''' without regard to case. The old file is replaced only after the whole download has
+    ''' arrived, by moving the download over it.
     ''' </summary>
     Public Function FTPUpdateProg(ByVal psFile As String, ByVal pbShowMsg As Boolean) As Boolean
         Dim lsTemp As String = Path.GetTempFileName()
@@ -22,7 +23,12 @@ Public Module bmFTP
             Using lResponse = lRequest.GetResponse(), lStream = lResponse.GetResponseStream(), lOut = File.Create(lsTemp)
                 lStream.CopyTo(lOut)
             End Using
-            File.Copy(lsTemp, App.Path & "\" & psFile, True)
+            Dim lsTarget As String = App.Path & "\" & psFile
+            For Each lsFile In Directory.GetFiles(App.Path)
+                If String.Compare(Path.GetFileName(lsFile), psFile, True) = 0 Then lsTarget = lsFile : Exit For
+            Next
+            If File.Exists(lsTarget) Then File.Delete(lsTarget)
+            File.Move(lsTemp, lsTarget)
             lsMsg = _T("程式更新完成:", "") & psFile
             lbOK = True
         Catch ex As Exception

@@ -178,6 +178,8 @@ Public Class SettingsTests
         Directory.CreateDirectory(lsServed)
         File.WriteAllText(Path.Combine(lsServed, App.EXEName & ".EXE"), "new program")
         Dim lsTarget = Path.Combine(App.Path, App.EXEName & ".EXE")
+        Dim lsBuilt = Path.Combine(App.Path, App.EXEName & ".exe")
+        File.WriteAllText(lsBuilt, "old program")
         Dim liPort = FreePort()
         Dim lServer = Process.Start(New ProcessStartInfo(If(File.Exists("/usr/bin/python3"), "/usr/bin/python3", "python3"),
                                     "-m pyftpdlib -i 127.0.0.1 -p " & liPort & " -d " & lsServed) With {.UseShellExecute = False, .RedirectStandardError = True})
@@ -191,12 +193,19 @@ Public Class SettingsTests
                     Thread.Sleep(100)
                 End Try
             Next
+            ' The built BIStore.exe is replaced; no second file lands under the asked name.
             Assert.Equal("程式更新完成:" & App.EXEName & ".EXE", UpdateProg(liPort))
+            Assert.Equal("new program", File.ReadAllText(lsBuilt))
+            Assert.DoesNotContain(App.EXEName & ".EXE", Directory.GetFiles(App.Path).Select(AddressOf Path.GetFileName))
+            ' With no such file, the download lands under the asked name.
+            File.Delete(lsBuilt)
+            UpdateProg(liPort)
             Assert.Equal("new program", File.ReadAllText(lsTarget))
         Finally
             lServer.Kill()
             lServer.WaitForExit()
             File.Delete(lsTarget)
+            File.Delete(lsBuilt)
         End Try
     End Sub
 
