@@ -27,7 +27,7 @@ Public Module bmFTP
             For Each lsFile In Directory.GetFiles(App.Path)
                 If String.Compare(Path.GetFileName(lsFile), psFile, True) = 0 Then lsTarget = lsFile : Exit For
             Next
-            If File.Exists(lsTarget) Then File.Delete(lsTarget)
+            File.Delete(lsTarget)
             File.Move(lsTemp, lsTarget)
             lsMsg = _T("程式更新完成:", "") & psFile
             lbOK = True
