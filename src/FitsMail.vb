@@ -100,6 +100,7 @@ Err_1:
         lbReturn = True
 Exit_1:
         On Error GoTo 0
+        If lSmtpMail IsNot Nothing Then lSmtpMail.Dispose()
         Return lbReturn
 Err_1:
         ErrorProc("Send")

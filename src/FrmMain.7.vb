@@ -180,6 +180,7 @@ Partial Public Class frmMain
 ExitSub:
         ' Errors are ignored here so the button is always restored.
         On Error Resume Next
+        Me.Cursor = Cursors.Arrow
         sender.Visible = True
         Exit Sub
 ErrorHandler:
@@ -499,6 +500,7 @@ errHand:
 
 ExitSub:
         On Error Resume Next
+        Me.Cursor = Cursors.Arrow
         sender.Visible = True
         Exit Sub
 ErrorHandler:

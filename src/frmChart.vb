@@ -31,7 +31,7 @@ Public Class frmChart
             Dim lsRptPath As String = getIni("FilePath")
             Dim lsOutFile As String = AddBackslash(lsRptPath, "\") & FileName
             SaveToFile(lsOutFile)
-            cmdSendMail.PerformClick()
+            cmdSendMail_Click(cmdSendMail, EventArgs.Empty)
             End
         End If
         Me.ShowDialog()
@@ -103,6 +103,7 @@ L1:
         WriteLog("MailTo:" & MAIL_TO)
         oMsg.Dispose()
         oMsg = Nothing
+        If oSmtp IsNot Nothing Then oSmtp.Dispose()
         oSmtp = Nothing
 
         sender.visible = True

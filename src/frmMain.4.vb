@@ -91,7 +91,7 @@ Partial Public Class frmMain
                     vSQL = vSQL & " Sum(Qty) AS SumQty, Sum(Amt) AS SumAmt "
                     vSQL = vSQL & " from ORDERI  "
                     vSQL = vSQL & " Where OrderDate = " & goFC.QuotDate(mdDate)
-                    vSQL = vSQL & " And Price > 0 "
+                    vSQL = vSQL & If(chkNoCalcByZero.Checked = True, " And Price > 0 ", " And Price >= 0 ")
                     vSQL = vSQL & " And ItemName = " & QuotStr(sItemName, False)
                     rs2 = goFC.Execute(vSQL, 0)
                     If rs2.EOF Then

@@ -148,15 +148,16 @@ Partial Public Class frmMain
             i1 = 0
             i2 = 0
             ' Each category block starts at the row whose column 0 is not blank, because repeated
-            ' category names were cleared. The block ends at the row just above its subtotal row.
-            ' The loop stops at .Rows - 2 so the grand total row is skipped.
+            ' category names were cleared, or else just after the previous subtotal row. The block
+            ' ends at its subtotal row, still empty when summed, so a category without items sums
+            ' to 0. The loop stops at .Rows - 2 so the grand total row is skipped.
             For i = 3 To .Rows - 2
                 If .Item(i, 0) <> "" Then
                     i1 = i
                     qq = .Item(i, 0)
                 End If
                 If .Item(i, 1) = _T("類別合計", "") Then
-                    i2 = i - 1
+                    i2 = i
                     .Item(i, 2) = .Aggregate(C1.Win.C1FlexGrid.AggregateEnum.Sum, i1, 2, i2, 2)
                     .Item(i, 3) = .Aggregate(C1.Win.C1FlexGrid.AggregateEnum.Sum, i1, 3, i2, 3)
                     ds = mdDateB
@@ -166,6 +167,7 @@ Partial Public Class frmMain
                         ds = ds.AddDays(1)
                         ii = ii + 1
                     Loop
+                    i1 = i + 1
                 End If
             Next
             .AutoSize(0, 1)
@@ -316,15 +318,16 @@ Err_Handler:
             Dim i2 As Integer
             i1 = 0
             i2 = 0
-            ' Each department block runs from its non-blank name row down to the row above its
-            ' subtotal row. The grand total row is excluded.
+            ' Each department block runs from its non-blank name row, or else from just after the
+            ' previous subtotal row, down to its own still-empty subtotal row. The grand total row
+            ' is excluded.
             For i = 3 To .Rows - 2
                 If .Item(i, 0) <> "" Then
                     i1 = i
                     qq = .Item(i, 0)
                 End If
                 If .Item(i, 1) = _T("部門合計", "") Then
-                    i2 = i - 1
+                    i2 = i
                     .Item(i, 2) = .Aggregate(C1.Win.C1FlexGrid.AggregateEnum.Sum, i1, 2, i2, 2)
                     .Item(i, 3) = .Aggregate(C1.Win.C1FlexGrid.AggregateEnum.Sum, i1, 3, i2, 3)
                     ds = mdDateB
@@ -334,6 +337,7 @@ Err_Handler:
                         ds = ds.AddDays(1)
                         ii = ii + 1
                     Loop
+                    i1 = i + 1
                 End If
             Next
             .AutoSize(0, 1)
@@ -447,7 +451,7 @@ Err_Handler:
                     vSQL = vSQL & " from ORDERI  "
                     vSQL = vSQL & " Where OrderDate >= " & goFC.QuotDate(ds)
                     vSQL = vSQL & "   And OrderDate <= " & goFC.QuotDate(ds.AddMonths(1).AddDays(-1))
-                    vSQL = vSQL & " And Price > 0 "
+                    vSQL = vSQL & If(chkNoCalcByZero.Checked, " And Price > 0 ", " And Price >= 0 ")
                     vSQL = vSQL & " And ItemName = " & QuotStr(ID, False)
 
                     Dim rs_2 As FitsRS = goFC.Execute(vSQL, 0)

@@ -137,6 +137,8 @@ NextItem:
         fgMATmp.Row = 0
         '--計算銷售佔比
         K = fgMATmp.Rows - 1
+        ' With no products, the divisor becomes 1, as for the sales above, and the report is empty.
+        If K = 0 Then K = 1
         ' The threshold share is SPRate split evenly over the K products, rounded to 2 decimals.
         ' For example, SPRate 80 with 8 products gives 10%.
         ldTmp2 = Int((ldSPRate / K) * 100 + 0.5) / 100
@@ -322,7 +324,7 @@ EventErr:
         lsTmp = InputBox(_T("請輸入報表要傳送的郵箱地址", ""))
         If Trim(lsTmp) = "" Then Exit Sub
         fgMailList.AddItem(lsTmp)
-        msMailTo = msMailTo & "," & lsTmp
+        msMailTo = IIf(msMailTo = "", lsTmp, msMailTo & "," & lsTmp)
         putIni("PARAM", "MailTo", msMailTo)
 EventExit:
         On Error Resume Next

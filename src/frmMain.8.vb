@@ -99,12 +99,13 @@ Partial Public Class frmMain
             Next iRow
         End With
 
+ExitSub:
         Exit Sub
 ErrorHandler:
         ErrorProc("PrintF_Data")
-        ' Logs, then continues with the next statement, so one failing query does not stop the
-        ' rest of the report.
-        Resume Next
+        ' Ends this block, as PrintE_Data does: going on would read the previous query's record
+        ' set. The caller still adds the other block and shows the report.
+        Resume ExitSub
     End Sub
 
     Private Sub txtDefCostRate_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtDefCostRate.TextChanged

@@ -333,6 +333,7 @@ Partial Public Class frmMain
 cmdChangeDB_Click_Exit:
         ' Stops any error here from re-entering the handler while the button is restored.
         On Error Resume Next
+        Cursor = Cursors.Arrow
         sender.visible = True
         Exit Sub
 cmdChangeDB_Click_Err:

@@ -117,9 +117,13 @@ L1:     ErrorProc("SaveToFile") : Resume L0
         DoEvents()
         WriteLog("MailTo:" & MAIL_TO)
         mail.Dispose() : mail = Nothing
-        smtp = Nothing
+        smtp.Dispose() : smtp = Nothing
         sender.visible = True
 L0:     On Error Resume Next
+        ' After an error too: the button comes back and the attachment's file is released.
+        sender.visible = True
+        If mail IsNot Nothing Then mail.Dispose()
+        If smtp IsNot Nothing Then smtp.Dispose()
         Exit Sub
 L1:     ErrorProc("cmdSendMail_Click") : Resume L0
     End Sub

@@ -183,6 +183,23 @@ Public Class ReportTests
         Assert.Equal(5, g.Rows)
         Assert.Equal("10月|1600||6||266.67||2||800|", Line(g, 3, 11))
         Assert.Equal("11月|2000|25%|9|50%|222.22|-16.67%|1|-50%|2000|150%", Line(g, 4, 11))
+        ' A mistyped day in Holiday.txt fails the block's query: each block stops there with one message and no figures.
+        Dim lsHoliday = Path.Combine(Application.StartupPath, "Holiday.txt"), liMsgs = 0
+        File.WriteAllText(lsHoliday, "2026/11/31" & vbCrLf)
+        Dim lTimer As New Timer With {.Interval = 100}
+        AddHandler lTimer.Tick, Sub()
+                                    For Each lMsg In Application.OpenForms.OfType(Of frmMsg).Where(Function(m) m.Visible).ToList
+                                        liMsgs += 1 : lMsg.Close()
+                                    Next
+                                End Sub
+        lTimer.Start()
+        Try
+            g = Report(f.cmdPrint_F)
+        Finally
+            lTimer.Stop() : File.Delete(lsHoliday)
+        End Try
+        Assert.Equal(2, liMsgs)
+        Assert.Equal({"10月|||", "平日", "10月|||"}, {Line(g, 8, 4), g(10, 0), Line(g, 12, 4)})
         f.Close()
     End Sub
 
@@ -247,12 +264,14 @@ Public Class ReportTests
     Public Sub MenuTypes_SelectedTypesWithSubtotals()
         Reset()
         SeedMenu()
+        Sql("insert into menutype (rno, typeno, typename) values (3, 30, '甜點')")
         Dim f = OpenMain("2026-11-02", "2026-11-03", "pagMenuType")
-        f.fgType.IsSelected(1) = True : f.fgType.IsSelected(2) = True
+        f.fgType.IsSelected(1) = True : f.fgType.IsSelected(2) = True : f.fgType.IsSelected(3) = True
         Dim g = Rpt(f.cmdPrint_2A)
-        Assert.Equal(10, g.Rows)
-        Assert.Equal({"主餐|牛肉麵|600|4|450|150", "|雞肉飯|0|0|0|0", "|類別合計|600|4|450|150", "飲料|紅茶|90|3|90|0", "|冰水|0|2|0|0", "|類別合計|90|5|90|0", "|合計|690|9|540|150"},
-                     Enumerable.Range(3, 7).Select(Function(r) Line(g, r, 6)).ToArray())
+        Assert.Equal(11, g.Rows)
+        ' 甜點 has no items: its subtotal is 0.
+        Assert.Equal({"主餐|牛肉麵|600|4|450|150", "|雞肉飯|0|0|0|0", "|類別合計|600|4|450|150", "飲料|紅茶|90|3|90|0", "|冰水|0|2|0|0", "|類別合計|90|5|90|0", "|類別合計|0|0|0|0", "|合計|690|9|540|150"},
+                     Enumerable.Range(3, 8).Select(Function(r) Line(g, r, 6)).ToArray())
         f.Close()
     End Sub
 
@@ -261,10 +280,11 @@ Public Class ReportTests
         Reset()
         SeedMenu()
         Dim f = OpenMain("2026-11-02", "2026-11-03", "pagKPType")
-        f.fgKPType.IsSelected(2) = True
+        f.fgKPType.IsSelected(2) = True : f.fgKPType.IsSelected(3) = True
         Dim g = Rpt(f.cmdPrint_3A)
-        Assert.Equal(7, g.Rows)
-        Assert.Equal({"吧台|冰水|0|2|0|0", "|紅茶|90|3|90|0", "|部門合計|90|5|90|0", "|合計|90|5|90|0"}, Enumerable.Range(3, 4).Select(Function(r) Line(g, r, 6)).ToArray())
+        Assert.Equal(8, g.Rows)
+        ' 其它 (no department) has no items: its subtotal is 0.
+        Assert.Equal({"吧台|冰水|0|2|0|0", "|紅茶|90|3|90|0", "|部門合計|90|5|90|0", "|部門合計|0|0|0|0", "|合計|90|5|90|0"}, Enumerable.Range(3, 5).Select(Function(r) Line(g, r, 6)).ToArray())
         f.Close()
     End Sub
 
@@ -369,7 +389,9 @@ Public Class ReportTests
         f.optQty.Checked = True
         Dim g = Rpt(f.cmdPrint_B)
         Assert.Equal("[統計數量]", g(0, 10))
-        Assert.Equal({"牛肉麵|600|4|3|1|4", "紅茶|90|3|3|0|3", "冰水|0|2|0|0|0", "雞肉飯|80|1|1|0|1", "合計|770|10|7|1|8"}, Enumerable.Range(3, 5).Select(Function(r) Line(g, r, 6)).ToArray())
+        ' The day and month columns count the free 冰水 as its quantity column does.
+        Assert.Equal({"牛肉麵|600|4|3|1|4", "紅茶|90|3|3|0|3", "冰水|0|2|2|0|2", "雞肉飯|80|1|1|0|1", "合計|770|10|9|1|10"}, Enumerable.Range(3, 5).Select(Function(r) Line(g, r, 6)).ToArray())
+        Assert.Equal("冰水|0|2|2|2", Line(Rpt(f.cmdPrint_D), 5, 5))
         g = Rpt(f.cmdPrint_C)
         Assert.Equal("[統計客數]", g(0, 10))
         Assert.Equal("2026-11-02(一)|3|4|2|9", Line(g, 3, 5))
