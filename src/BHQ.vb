@@ -47,7 +47,7 @@ Public Class BHQ
     ''' Returns the template with [DBNAME] replaced by the store's compno. Returns Nothing if no
     ''' template is loaded, the ID is empty or the store is not found.
     ''' </summary>
-    Shared Function GetStoreStoreCntStr(psStoreID As String) As String
+    Shared Function GetStoreCntStr(psStoreID As String) As String
         Dim ls As String = ""
         Dim lsDBName As String
         Dim lrs As FitsRS
@@ -61,17 +61,15 @@ Public Class BHQ
             Return Nothing
         End If
         lsDBName = lrs(0)
-        GetStoreStoreCntStr = _storeCntStr.Replace("[DBNAME]", lsDBName)
+        GetStoreCntStr = _storeCntStr.Replace("[DBNAME]", lsDBName)
     End Function
     ''' <summary>
     ''' Performs the same compno lookup, then opens the connection through GetStore.
     ''' </summary>
     Shared Function GetStoreByID(psStoreID As String) As FitsConnection
         Dim ls As String = ""
-        Dim lsCNTSTR As String
         Dim lsDBName As String
         Dim lrs As FitsRS
-        Dim lFC As FitsConnection
         If _storeCntStr = "" Then Return Nothing
         If psStoreID = "" Then Return Nothing
         If _cnt Is Nothing Then Return Nothing
@@ -82,13 +80,11 @@ Public Class BHQ
             Return Nothing
         End If
         lsDBName = lrs(0)
-        lsCNTSTR = _storeCntStr.Replace("[DBNAME]", lsDBName)
         Return GetStore(lsDBName)
     End Function
 
     Shared Function GetStore(psDBName As String) As FitsConnection
         Dim ls As String
-        Dim lsMsg As String
         Dim lFC As FitsConnection
         If _storeCntStr = "" OrElse psDBName = "" Then Return Nothing
         ls = _storeCntStr.Replace("[DBNAME]", psDBName)

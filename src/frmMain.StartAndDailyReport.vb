@@ -176,7 +176,7 @@ Partial Public Class frmMain
             Dim lST As My.Store
             For lI = 0 To My.Application.StoreList.Count - 1
                 lST = My.Application.StoreList.Item(lI)
-                fgStore.AddItem(lST.StroeID)
+                fgStore.AddItem(lST.StoreID)
                 ' Each row keeps its Store object so the selected branch can be read back from the
                 ' grid.
                 fgStore.RowData(fgStore.Rows - 1) = lST

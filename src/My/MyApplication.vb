@@ -97,7 +97,7 @@ Err_1:
         Do Until lrs.EOF
             lo = New Store
             lo.DBName = lrs("CompNo") & ""
-            lo.StroeID = lrs("Storeid") & ""
+            lo.StoreID = lrs("Storeid") & ""
             StoreList.Add(lo)
             lrs.MoveNext()
         Loop
@@ -128,7 +128,7 @@ Err_1:
         Dim lFC As New FitsConnection(lsCNT)
         If lFC.IsOpen Then
             goFC = lFC
-            gStoreID = pStore.StroeID
+            gStoreID = pStore.StoreID
         End If
         lbReturn = lFC.IsOpen
 Exit_1:
@@ -145,7 +145,7 @@ Err_1:
 End Class
 
 Public Class Store
-    Property StroeID
+    Property StoreID
     Property DBName
 End Class
 

@@ -153,7 +153,7 @@ Public Class SettingsTests
         lBHQ.Execute("insert into store values ('A', 'T01', '1', 1), ('B', 'T02', '1', 2)")
         lBHQ.Execute("insert into id_apsys values ('BK', '" & DbBHQ.Replace("DATABASE=BHQ", "DATABASE=[DBNAME]").Replace("PWD=<DB_PASSWORD>;", "") & "')")
         Assert.True(BHQ.Open(DbBHQ))
-        Assert.Equal(DbBHQ.Replace("BHQ", "T02"), BHQ.GetStoreStoreCntStr("B"))
+        Assert.Equal(DbBHQ.Replace("BHQ", "T02"), BHQ.GetStoreCntStr("B"))
         Assert.Equal("T02", BHQ.GetStoreByID("B").Execute("select current_database()")(0))
         Assert.Equal("T01", BHQ.GetStore("T01").Execute("select current_database()")(0))
         Assert.Null(BHQ.GetStoreByID("Z"))
