@@ -31,10 +31,10 @@ Partial Public Class frmMain
         Dim st As String
         Dim k As Integer
         Dim TitleStr1 As String
-        Dim qq As String
+        Dim sItemName As String
         Dim ds As Date
-        Dim ds2 As Decimal
-        Dim ds3 As Decimal
+        Dim dQty As Decimal
+        Dim dAmt As Decimal
         Dim ii As Integer
         Dim cTNo As String
         Dim cTNoName As String
@@ -84,7 +84,7 @@ Partial Public Class frmMain
                     SavTName = ""
                     Do While rs_1.EOF = False
                         cTNo = rs_1!TypeNo
-                        qq = rs_1!ItemName
+                        sItemName = rs_1!ItemName
                         cTNoName = getTypeName(cTNo)
                         ' Only the first row of a category shows its name. The subtotal pass below
                         ' relies on this non-blank cell to find where each block starts.
@@ -96,27 +96,25 @@ Partial Public Class frmMain
                         ' The period total uses the text box values, while each day below uses a
                         ' single date as both begin and end. If the calculation fails, the row
                         ' shows 0 instead of stopping the report.
-                        If CalcItemSales(qq, txtDateB.Text, txtDateE.Text, ds2, ds3) = False Then
-                            ds2 = 0 : ds3 = 0
+                        If CalcItemSales(sItemName, txtDateB.Text, txtDateE.Text, dQty, dAmt) = False Then
+                            dQty = 0 : dAmt = 0
                         End If
-                        st = cTNoName & vbTab & qq
+                        st = cTNoName & vbTab & sItemName
                         .AddItem(st)
-                        ' ds3 goes into the amount column and ds2 into the quantity column,
-                        ' matching the header. The day columns show only the measure chosen by
-                        ' optAmt.
-                        .Item(.Rows - 1, 2) = RoundFS(ds3)
-                        .Item(.Rows - 1, 3) = RoundFS(ds2)
+                        ' The day columns show only the measure chosen by optAmt.
+                        .Item(.Rows - 1, 2) = RoundFS(dAmt)
+                        .Item(.Rows - 1, 3) = RoundFS(dQty)
                         ii = k
                         ds = mdDateB
                         Dim dTmp As Decimal
                         Do While DateTime.Compare(ds, mdDateE) <= 0
-                            If CalcItemSales(qq, ds, ds, ds2, ds3) = False Then
-                                ds2 = 0 : ds3 = 0
+                            If CalcItemSales(sItemName, ds, ds, dQty, dAmt) = False Then
+                                dQty = 0 : dAmt = 0
                             End If
                             If optAmt.Checked Then
-                                dTmp = ds3
+                                dTmp = dAmt
                             Else
-                                dTmp = ds2
+                                dTmp = dQty
                             End If
                             .Item(.Rows - 1, ii) = RoundFS(dTmp)
                             ds = ds.AddDays(1)
@@ -154,7 +152,6 @@ Partial Public Class frmMain
             For i = 3 To .Rows - 2
                 If .Item(i, 0) <> "" Then
                     i1 = i
-                    qq = .Item(i, 0)
                 End If
                 If .Item(i, 1) = _T("類別合計", "") Then
                     i2 = i
@@ -214,11 +211,11 @@ Err_Handler:
         Dim st As String
         Dim k As Integer
         Dim TitleStr1 As String
-        Dim qq As String
+        Dim sItemName As String
         Dim KP As String
         Dim ds As Date
-        Dim ds2 As Decimal
-        Dim ds3 As Decimal
+        Dim dQty As Decimal
+        Dim dAmt As Decimal
         Dim ii As Integer
         Dim cTNoName As String
         Dim SavTName As String
@@ -263,7 +260,7 @@ Err_Handler:
 
                     cTNoName = "" : SavTName = ""
                     Do While rs_1.EOF = False
-                        qq = rs_1!ItemName
+                        sItemName = rs_1!ItemName
                         ' The name depends only on the department, not on the item, so it is the
                         ' same for every row. Only the first row keeps it. If no description is
                         ' found, the department code is shown instead.
@@ -273,24 +270,24 @@ Err_Handler:
                         Else
                             SavTName = cTNoName
                         End If
-                        If CalcItemSales(qq, txtDateB.Text, txtDateE.Text, ds2, ds3) = False Then
-                            ds2 = 0 : ds3 = 0
+                        If CalcItemSales(sItemName, txtDateB.Text, txtDateE.Text, dQty, dAmt) = False Then
+                            dQty = 0 : dAmt = 0
                         End If
-                        st = cTNoName & vbTab & qq
+                        st = cTNoName & vbTab & sItemName
                         .AddItem(st)
-                        .Item(.Rows - 1, 2) = RoundFS(ds3)
-                        .Item(.Rows - 1, 3) = RoundFS(ds2)
+                        .Item(.Rows - 1, 2) = RoundFS(dAmt)
+                        .Item(.Rows - 1, 3) = RoundFS(dQty)
                         ii = k
                         ds = mdDateB
                         Dim dTmp As Decimal
                         Do While DateTime.Compare(ds, mdDateE) <= 0
-                            If CalcItemSales(qq, ds, ds, ds2, ds3) = False Then
-                                ds2 = 0 : ds3 = 0
+                            If CalcItemSales(sItemName, ds, ds, dQty, dAmt) = False Then
+                                dQty = 0 : dAmt = 0
                             End If
                             If optAmt.Checked Then
-                                dTmp = ds3
+                                dTmp = dAmt
                             Else
-                                dTmp = ds2
+                                dTmp = dQty
                             End If
                             .Item(.Rows - 1, ii) = RoundFS(dTmp)
                             ds = ds.AddDays(1)
@@ -324,7 +321,6 @@ Err_Handler:
             For i = 3 To .Rows - 2
                 If .Item(i, 0) <> "" Then
                     i1 = i
-                    qq = .Item(i, 0)
                 End If
                 If .Item(i, 1) = _T("部門合計", "") Then
                     i2 = i
@@ -370,11 +366,10 @@ Err_Handler:
 
         Dim frm As New frmView
         Dim i As Integer
-        Dim qq As String
         Dim ds As Date
-        Dim ds3 As Decimal
+        Dim dValue As Decimal
         Dim ii As Integer
-        Dim ID As String
+        Dim sItemName As String
 
         Dim d1 As Date
         Dim d2 As Date
@@ -436,9 +431,8 @@ Err_Handler:
             Dim rs_1 As FitsRS = goFC.Execute(vSQL, 0)
 
             Do While rs_1.EOF = False
-                ID = rs_1!ItemName
-                qq = ID
-                .AddItem(qq)
+                sItemName = rs_1!ItemName
+                .AddItem(sItemName)
                 ' The whole-range amount and quantity come straight from the grouped query. The
                 ' month columns below are queried one month at a time.
                 .Item(.Rows - 1, 1) = RoundFS(rs_1!SumAmt)
@@ -452,20 +446,20 @@ Err_Handler:
                     vSQL = vSQL & " Where OrderDate >= " & goFC.QuotDate(ds)
                     vSQL = vSQL & "   And OrderDate <= " & goFC.QuotDate(ds.AddMonths(1).AddDays(-1))
                     vSQL = vSQL & If(chkNoCalcByZero.Checked, " And Price > 0 ", " And Price >= 0 ")
-                    vSQL = vSQL & " And ItemName = " & QuotStr(ID, False)
+                    vSQL = vSQL & " And ItemName = " & QuotStr(sItemName, False)
 
                     Dim rs_2 As FitsRS = goFC.Execute(vSQL, 0)
                     ' A month with no result row shows as 0.
                     If rs_2.EOF Then
-                        ds3 = 0
+                        dValue = 0
                     Else
                         If optAmt.Checked Then
-                            ds3 = rs_2!SumAmt
+                            dValue = rs_2!SumAmt
                         Else
-                            ds3 = rs_2!SumQty
+                            dValue = rs_2!SumQty
                         End If
                     End If
-                    .Item(.Rows - 1, ii) = RoundFS(ds3)
+                    .Item(.Rows - 1, ii) = RoundFS(dValue)
                     ds = ds.AddMonths(1)
                     ii = ii + 1
                 Loop

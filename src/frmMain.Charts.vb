@@ -39,18 +39,17 @@ Partial Public Class frmMain
 		Dim lam() As Decimal
 		Dim lsd() As String
 		Dim liCustn() As Integer
-		Dim lld_Disc As Decimal
-		Dim lld_Out As Decimal
+		Dim lld_CheckAmt As Decimal
 		Dim lld_ItemAmt As Decimal
-		Dim lld_PayAmt As Decimal
-		Dim lld_SaleAmt As Decimal
-		Dim lld_TaxAmt As Decimal
+		Dim lld_ServAmt As Decimal
+		Dim lld_Prepaid As Decimal
+		Dim lld_Offset As Decimal
 		Dim lld_DayAmt As Decimal
 		Dim lld_DayCustn As Integer
-		Dim lld_FromSalary As Decimal
-		Dim lld_Other As Decimal
-		Dim lld_ChangeAmt As Decimal
-		Dim lld_TotalAmt As Decimal
+		Dim lld_Cost As Decimal
+		Dim lld_Overpaid As Decimal
+		Dim lld_Discount As Decimal
+		Dim lld_Markdown As Decimal
 		Dim lss_ErrMsg As String
 		Dim lfrmChart As frmChart
 
@@ -94,30 +93,29 @@ Partial Public Class frmMain
 			' Only the day of the month is used as the X label, so a range crossing a month
 			' boundary repeats day numbers.
 			lsd(li_day) = CStr(lmDateB.Day)
-			lld_Disc = 0
 			lld_DayCustn = 0
-			lld_Out = 0
+			lld_CheckAmt = 0
 			lld_ItemAmt = 0
-			lld_PayAmt = 0
-			lld_SaleAmt = 0
-			lld_TaxAmt = 0
+			lld_ServAmt = 0
+			lld_Prepaid = 0
+			lld_Offset = 0
 			lld_DayAmt = 0
-			lld_FromSalary = 0
-			lld_Other = 0
-			lld_ChangeAmt = 0
-			lld_TotalAmt = 0
+			lld_Cost = 0
+			lld_Overpaid = 0
+			lld_Discount = 0
+			lld_Markdown = 0
 
-            bmBK3.CalcDailySales(lmDateB, "", lld_Out _
+            bmBK3.CalcDailySales(lmDateB, "", lld_CheckAmt _
                                              , lld_ItemAmt _
-                                             , lld_PayAmt _
-                                             , lld_SaleAmt _
-                                             , lld_TaxAmt _
+                                             , lld_ServAmt _
+                                             , lld_Prepaid _
+                                             , lld_Offset _
                                              , lld_DayAmt _
                                              , lld_DayCustn _
-                                             , lld_FromSalary _
-                                             , lld_Other _
-                                             , lld_ChangeAmt _
-                                             , lld_TotalAmt)
+                                             , lld_Cost _
+                                             , lld_Overpaid _
+                                             , lld_Discount _
+                                             , lld_Markdown)
 
 			' Only the day amount and the customer count are charted. The other outputs are reset
 			' each day and then ignored.
@@ -301,7 +299,7 @@ ErrProc:
             ' The query is sorted descending, so the first five groups fill slots 0 to 4 and every
             ' later group adds into slot 5, the "other" slice. With five or fewer groups, slot 5
             ' stays 0, and any unfilled slots keep an empty name and a value of 0.
-            If liItem = 5 Then
+            If liItem = liItems Then
                 If optAmt.Checked Then
                     lam(liItem) += lld_SumAmt
                 Else
@@ -316,8 +314,8 @@ ErrProc:
                 End If
             End If
 
-            If liItem >= 5 Then
-                liItem = 5
+            If liItem >= liItems Then
+                liItem = liItems
             Else
                 liItem += 1
             End If

@@ -13,7 +13,6 @@ Partial Public Class frmMain
         Dim i As Integer
         Dim rs As FitsRS
         Dim rs2 As FitsRS
-        Dim sItem As String
         Dim sItemName As String
 
         Dim lSumX As Integer
@@ -80,8 +79,7 @@ Partial Public Class frmMain
             rs = goFC.Execute(vSQL, 0)
             Do While Not rs.EOF
                 sItemName = rs.GetData("ItemName")
-                sItem = sItemName
-                .AddItem(sItem)
+                .AddItem(sItemName)
                 .SetData(.Rows - 1, 1, RoundFS(rs.GetData("SumAmt")))
                 .SetData(.Rows - 1, 2, RoundFS(rs.GetData("SumQty")))
                 i = 3
@@ -151,11 +149,11 @@ errHandle:
 #Region "function cmdPrint_C_Click"
     Private Sub cmdPrint_C_Click(ByVal sender As System.Object, _
                                  ByVal e As System.EventArgs) Handles cmdPrint_C.Click
-        Dim mdQty As Decimal
+        Dim mdValue As Decimal
         Dim mdvar As Decimal
         Dim mdAmt As Decimal
-        Dim mlQty As Integer
-        Dim mlVar As Integer
+        Dim mlCustQty As Integer
+        Dim mlChecks As Integer
         Dim mdDate As Date
         Dim mfrmView As frmView
         Dim i As Integer
@@ -164,7 +162,7 @@ errHandle:
         Dim rs As FitsRS
         Dim rs1 As FitsRS
         Dim mS1, mS2 As String
-        Dim mIByAmt As Boolean
+        Dim mbCalcOK As Boolean
         Dim lSumX As Integer
         Dim vA, vX As String
         vA = ""
@@ -209,23 +207,23 @@ errHandle:
                 Do While Not rs1.EOF
                     mS1 = rs1.GetData("TimeB")
                     mS2 = rs1.GetData("TimeE")
-                    mIByAmt = CalcTimeSales(mdDate, mS1, mS2, mdvar, mdvar, mdvar, mdvar, mdvar, mdvar, _
-                                   mdAmt, mlQty, mlVar)
+                    mbCalcOK = CalcTimeSales(mdDate, mS1, mS2, mdvar, mdvar, mdvar, mdvar, mdvar, mdvar, _
+                                   mdAmt, mlCustQty, mlChecks)
                     ' A False result is taken to mean no usable figures for this slot, so the cell
                     ' shows 0.
-                    If mIByAmt = False Then
+                    If mbCalcOK = False Then
                         mdAmt = 0
-                        mlQty = 0
-                        mlVar = 0
+                        mlCustQty = 0
+                        mlChecks = 0
                     End If
-                    ' The day cells show either the amount or the quantity. CalcTimeSales failing
-                    ' leaves all three at zero.
+                    ' The day cells show either the amount or the customer count. CalcTimeSales
+                    ' failing leaves all three at zero.
                     If optAmt.Checked = True Then
-                        mdQty = mdAmt
+                        mdValue = mdAmt
                     Else
-                        mdQty = mlQty
+                        mdValue = mlCustQty
                     End If
-                    .SetData(.Rows - 1, mIntX + i, mdQty)
+                    .SetData(.Rows - 1, mIntX + i, mdValue)
                     i = i + 1
                     rs1.MoveNext()
                 Loop
@@ -487,14 +485,14 @@ errHandle:
                 Do While Not rs.EOF
                     mS2 = rs.GetData("TimeB")
                     mS3 = rs.GetData("TimeE")
-                    If CalcItemTimeSales(pSItemName, mdDate, mS2, mS3, mdAmt, mdQty) = False Then
+                    If CalcItemTimeSales(pSItemName, mdDate, mS2, mS3, mdQty, mdAmt) = False Then
                         mdAmt = 0
                         mdQty = 0
                     End If
                     If optAmt.Checked = True Then
-                        mdValue = mdQty
-                    Else
                         mdValue = mdAmt
+                    Else
+                        mdValue = mdQty
                     End If
                     .SetData(.Rows - 1, mIntX + i, RoundFS(mdValue))
                     i = i + 1

@@ -11,12 +11,12 @@ Partial Public Class frmMain
     ' 6A 利润ABC分析
     Private Sub cmdPrint_6A_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint_6A.Click
         On Error GoTo EventErr
-        Dim ldSumAR As Decimal
+        Dim ldSalesAmt As Decimal
         Dim ldAvgProfit As Decimal
         Dim ldSumProfit As Decimal
         Dim ldProfit As Decimal
-        Dim ldSalesAmt As Decimal
-        Dim ldSumSalesAmt As Decimal
+        Dim ldSalesQty As Decimal
+        Dim ldSumSalesQty As Decimal
         Dim ldPrice As Decimal
         Dim ldCost As Decimal
         Dim I As Integer
@@ -72,7 +72,7 @@ Partial Public Class frmMain
         If ldSPRate > 100 Then ldSPRate = 100
         '--------------------   
         ldSumProfit = 0
-        ldSumSalesAmt = 0
+        ldSumSalesQty = 0
         fgMATmp.ColAlignment(3) = AlignmentSettings.flexAlignRightCenter
         fgMATmp.ColAlignment(4) = AlignmentSettings.flexAlignRightCenter
         fgMATmp.ColAlignment(5) = AlignmentSettings.flexAlignRightCenter
@@ -99,17 +99,17 @@ Partial Public Class frmMain
             ldCost = Math.Round(ldCost, 0)
             ldProfit = ldPrice - ldCost
             ldProfit = Math.Round(ldProfit, 0)
-            '--計算銷售額
-            If CalcItemSales(lsItemName, txtDateB.Text, txtDateE.Text, ldSalesAmt, ldSumAR) = False Then
+            '--計算銷售量
+            If CalcItemSales(lsItemName, txtDateB.Text, txtDateE.Text, ldSalesQty, ldSalesAmt) = False Then
                 ' A failed sales lookup counts as no sales, so the item is still listed with share
                 ' 0.
-                ldSalesAmt = 0
+                ldSalesQty = 0
             End If
 
-            ' Unit profit is weighted by sales amount, so the average below is sales-weighted. For
-            ' example, profits 20 and 40 with sales 300 and 100 give (6000+4000)/400 = 25.
-            ldSumProfit = ldSumProfit + ldProfit * ldSalesAmt
-            ldSumSalesAmt = ldSumSalesAmt + ldSalesAmt
+            ' Unit profit is weighted by quantity sold, so the average below is quantity-weighted.
+            ' For example, profits 20 and 40 with 300 and 100 sold give (6000+4000)/400 = 25.
+            ldSumProfit = ldSumProfit + ldProfit * ldSalesQty
+            ldSumSalesQty = ldSumSalesQty + ldSalesQty
             lsLine = ""
             lsLine = lsLine & lsTypeName & vbTab
             lsLine = lsLine & lsTmp & vbTab
@@ -117,19 +117,19 @@ Partial Public Class frmMain
             fgMATmp.AddItem(lsLine)
             fgMATmp(fgMATmp.Rows - 1, 3) = ldPrice      '售價
             fgMATmp(fgMATmp.Rows - 1, 4) = ldCost       '單品成本
-            fgMATmp(fgMATmp.Rows - 1, 5) = ldSalesAmt       '銷售額
+            fgMATmp(fgMATmp.Rows - 1, 5) = ldSalesQty       '銷售量
             fgMATmp(fgMATmp.Rows - 1, 6) = ldProfit     '單品利潤
             adoTmp.MoveNext()
 NextItem:
         Loop
         ' With no sales at all, the divisor becomes 1, so every share is 0 and no division by zero
         ' occurs.
-        If ldSumSalesAmt = 0 Then ldSumSalesAmt = 1
+        If ldSumSalesQty = 0 Then ldSumSalesQty = 1
         For I = 1 To fgMATmp.Rows - 1
-            ldSalesAmt = fgMATmp(I, 5)  '銷售額
-            ' Share of total sales in percent, to one decimal. For example, 250 of 1000 gives
-            ' 25.0.
-            ldTmp1 = (ldSalesAmt / ldSumSalesAmt) * 100
+            ldSalesQty = fgMATmp(I, 5)  '銷售量
+            ' Share of the total quantity sold in percent, to one decimal. For example, 250 of 1000
+            ' gives 25.0.
+            ldTmp1 = (ldSalesQty / ldSumSalesQty) * 100
             ldTmp1 = Math.Round(ldTmp1, 1)
             fgMATmp(I, 7) = ldTmp1      '銷售佔比
         Next I
@@ -143,7 +143,7 @@ NextItem:
         ' For example, SPRate 80 with 8 products gives 10%.
         ldTmp2 = Int((ldSPRate / K) * 100 + 0.5) / 100
         ' Int(x + 0.5) rounds half up for positive values.
-        ldAvgProfit = Int(ldSumProfit / ldSumSalesAmt + 0.5)     '平均每品利潤
+        ldAvgProfit = Int(ldSumProfit / ldSumSalesQty + 0.5)     '平均每品利潤
         '-----------------
         fgMATmp.Col = 7
         ' Sorting by share, highest first, makes each group list its products in descending share

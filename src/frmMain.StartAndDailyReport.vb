@@ -317,24 +317,24 @@ ERR_Renamed:
             Do While QStart <= mdDateE
                 .AddItem(Format(QStart, gCalendar) & "(" & CWeekDay(QStart) & ")")
 
-                Dim mcCustQty, mcInCome, mcDisc, mcAmount As Decimal
-                Dim mcZC, mcYS, mcPj, mcSC, mcKC, mcSP, mcCOST As Decimal
+                Dim mcCustQty, mcMarkdown, mcNetAmt, mcItemAmt As Decimal
+                Dim mcOverpaid, mcCheckAmt, mcOffset, mcDiscount, mcPrepaid, mcServAmt, mcCost As Decimal
 
-                CalcDailySales(QStart, "", mcYS, mcAmount, mcSP, mcKC, mcPj, mcDisc, mcCustQty, mcCOST, mcZC, mcSC, mcInCome)
+                CalcDailySales(QStart, "", mcCheckAmt, mcItemAmt, mcServAmt, mcPrepaid, mcOffset, mcNetAmt, mcCustQty, mcCost, mcOverpaid, mcDiscount, mcMarkdown)
                 ' Column 2 is the sum of the values placed in columns 3, 4 and 5. For example, 920
                 ' + 30 + 50 = 1000.
-                QTotal = mcDisc + mcSC + mcInCome
+                QTotal = mcNetAmt + mcDiscount + mcMarkdown
 
                 .Item(.Rows - 1, 1) = mcCustQty
                 .Item(.Rows - 1, 2) = QTotal
-                .Item(.Rows - 1, 3) = mcInCome
+                .Item(.Rows - 1, 3) = mcMarkdown
 
-                .Item(.Rows - 1, 4) = mcSC
-                .Item(.Rows - 1, 5) = mcDisc
-                .Item(.Rows - 1, 6) = mcKC
-                .Item(.Rows - 1, 7) = mcPj
-                .Item(.Rows - 1, 8) = mcZC
-                .Item(.Rows - 1, 9) = mcYS
+                .Item(.Rows - 1, 4) = mcDiscount
+                .Item(.Rows - 1, 5) = mcNetAmt
+                .Item(.Rows - 1, 6) = mcPrepaid
+                .Item(.Rows - 1, 7) = mcOffset
+                .Item(.Rows - 1, 8) = mcOverpaid
+                .Item(.Rows - 1, 9) = mcCheckAmt
 
                 '取結帳Amt
                 If CalcPayTypeAmt(CStr(QStart), "", "", pPayRecvAmt) = False Then
