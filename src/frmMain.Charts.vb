@@ -122,7 +122,7 @@ Partial Public Class frmMain
 			lam(li_day) = lld_DayAmt
 			liCustn(li_day) = lld_DayCustn
 
-            lss_ErrMsg = bmBase._T("查詢資料:", "") & CStr(lmDateB)
+            lss_ErrMsg = bmBase._T("查詢資料:", "") & lmDateB
             bmBase.DisplblMsg(Me.lblMsg, lss_ErrMsg, 0)
             bmBase.DoEvents()
 
@@ -381,7 +381,7 @@ ErrProc:
                         lds = Int(((lam(liItem) * 10000) / lam_Sum) + 0.5) / 100
                     End If
 
-                    lcdsS.Label = lsd(liItem) & "(" & CStr(lds) & "%)"
+                    lcdsS.Label = lsd(liItem) & "(" & lds & "%)"
 
                 Next
 

@@ -8,8 +8,8 @@ Partial Public Class frmMain
     ''' which resumes at the exit label so the button is always shown again.
     ''' </summary>
     Private Sub cmdPrint1_C_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint1_C.Click
-        On Error GoTo cmdChangeDB_Click_Err
-        If Not (CheckQryDate(False)) Then GoTo cmdChangeDB_Click_Exit
+        On Error GoTo cmdPrint1_C_Click_Err
+        If Not (CheckQryDate(False)) Then GoTo cmdPrint1_C_Click_Exit
         Dim nCostR As Integer
 
         nCostR = CInt(ValFS(getIni("CostRate")))
@@ -18,24 +18,24 @@ Partial Public Class frmMain
         Dim sTitle, sT, sC As String
         Dim rs1 As FitsRS
         Dim nT, nR As Integer
-        Dim nCheckNo As Integer, nCustT As Integer
+        Dim nCheckCount As Integer, nCustT As Integer
         Dim nCustQty As Integer, nTableQty As Integer
         Dim n As Integer, i As Integer, ii As Integer
-        Dim p As Decimal, c As Decimal, m As Decimal, mult As Decimal
+        Dim cost As Decimal, unitMargin As Decimal, marginAmt As Decimal, revenue As Decimal
         Dim nT1 As Integer, q As Integer, r As Integer
         Dim rs2 As FitsRS
         Dim sTN As String, sTP As String
-        Dim nTP As Integer, sC1 As String
+        Dim nTableCount As Integer, sC1 As String
         Dim item As String, itemno As String, qty As Decimal
-        Dim nQty As Decimal, nTemp As Integer
-        Dim nne As Decimal, ne As Decimal, ip As Decimal
+        Dim nQty As Decimal, nPrice As Integer
+        Dim sumQty As Decimal, sumMarginAmt As Decimal, sumRevenue As Decimal
 
         Dim nrow1 As Integer, nrow2 As Integer
-        Dim nalign As Decimal
+        Dim rowRevenue As Decimal
         Dim cell1 As String
-        Dim t1, te1, tc1, um1 As Decimal, t2, tm1, tm2 As Decimal
+        Dim t1, te1, rowQty, um1 As Decimal, t2, tm1, tm2 As Decimal
         Dim ysum As Integer, io As Integer
-        Dim tt1, tm11 As Decimal, tm2nne1 As Decimal
+        Dim itemRevenue, tm11 As Decimal, tm2nne1 As Decimal
 
         Dim totalDay As Integer
 
@@ -62,8 +62,8 @@ Partial Public Class frmMain
             Next
             .AddItem(vbTab & sender.Text)
             .AddItem(_T("店代號", "") + vbTab + vbTab + gStoreID)
-            nTP = 0
-            nCheckNo = 0 : nCustT = 0
+            nTableCount = 0
+            nCheckCount = 0 : nCustT = 0
             ' 客數及桌次數
             goFC.SQL = "Select sum(custTotal) as sumCust , count(*) as sumCheck from ocheck  where opdate >= " + goFC.QuotDate(txtDateB.Text) +
                       "   and opdate <= " + goFC.QuotDate(txtDateE.Text) +
@@ -73,9 +73,9 @@ Partial Public Class frmMain
             ' empty result gives zero for both.
             rs1 = goFC.Execute
             If rs1.EOF Then
-                nCheckNo = 0 : nCustT = 0
+                nCheckCount = 0 : nCustT = 0
             Else
-                nCheckNo = CInt(ValFS(rs1("sumCheck") & ""))
+                nCheckCount = CInt(ValFS(rs1("sumCheck") & ""))
                 nCustT = CInt(ValFS(rs1("sumCust") & ""))
             End If
 
@@ -91,13 +91,13 @@ Partial Public Class frmMain
 
             rs1 = goFC.Execute
             If rs1.EOF Then
-                nTP = 0
+                nTableCount = 0
             Else
-                nTP = CInt(ValFS(rs1("sumTable") & ""))
+                nTableCount = CInt(ValFS(rs1("sumTable") & ""))
             End If
 
-            .AddItem(_T("總桌數", "") + vbTab + vbTab + CStr(nTP))
-            .AddItem(_T("總帳單數", "") + vbTab + vbTab + CStr(nCheckNo))
+            .AddItem(_T("總桌數", "") + vbTab + vbTab + CStr(nTableCount))
+            .AddItem(_T("總帳單數", "") + vbTab + vbTab + CStr(nCheckCount))
             .AddItem(_T("總來客數'", "") + vbTab + vbTab + CStr(nCustT))
 
             .AddItem(sTitle.Replace("#", vbTab))
@@ -110,8 +110,8 @@ Partial Public Class frmMain
 
             rs1 = goFC.Execute
             While Not rs1.EOF
-                sC = CStr(rs1("TypeNo") & "")
-                sT = CStr(rs1("TypeName") & "")
+                sC = rs1("TypeNo") & ""
+                sT = rs1("TypeName") & ""
                 goFC.SQL = " select itemName , itemno , price1 from menuitem where typeno = " + sC +
                                 " and itemno < 900 and price1 > 0 " +
                                 " order by itemno "
@@ -124,26 +124,26 @@ Partial Public Class frmMain
 
                 r = 0
                 Do Until rs2.EOF
-                    item = CStr(rs2("ItemName") & "")
-                    nTemp = CInt(ValFS(rs2("Price1") & ""))
-                    p = CalcItemCost(item, nTemp, nCostR)
-                    c = nTemp - p
-                    itemno = CStr(rs2("ItemNo") & "")
+                    item = rs2("ItemName") & ""
+                    nPrice = CInt(ValFS(rs2("Price1") & ""))
+                    cost = CalcItemCost(item, nPrice, nCostR)
+                    unitMargin = nPrice - cost
+                    itemno = rs2("ItemNo") & ""
                     qty = CalcItemQty(item)
-                    m = qty * c
-                    mult = nTemp * qty
+                    marginAmt = qty * unitMargin
+                    revenue = nPrice * qty
                     ' Only items with a nonzero quantity get a row, so r counts only sold items.
                     If qty <> 0 Then
                         r = r + 1
-                        .AddItem(sT & vbTab & itemno & vbTab & item & vbTab & nTemp)
+                        .AddItem(sT & vbTab & itemno & vbTab & item & vbTab & nPrice)
                         ' RowData "0" marks a dish row and "T" a subtotal row; the total passes
                         ' below depend on this marker.
                         .RowData(.Rows - 1) = "0"
-                        .Item(.Rows - 1, 4) = p  ' 成本
-                        .Item(.Rows - 1, 5) = c  ' 毛利
+                        .Item(.Rows - 1, 4) = cost  ' 成本
+                        .Item(.Rows - 1, 5) = unitMargin  ' 毛利
                         .Item(.Rows - 1, 6) = qty
-                        .Item(.Rows - 1, 7) = m
-                        .Item(.Rows - 1, 10) = mult
+                        .Item(.Rows - 1, 7) = marginAmt
+                        .Item(.Rows - 1, 10) = revenue
                     End If
                     rs2.MoveNext()
                 Loop
@@ -161,45 +161,45 @@ Partial Public Class frmMain
             ' First pass: dish rows add to running sums. At each "T" row the sums are written and
             ' each dish's revenue share of its category goes to column 15. For example, 250 of
             ' 1000 gives Int(2500 + 0.5) / 100 = 25%.
-            nne = 0 : ne = 0 : ip = 0
+            sumQty = 0 : sumMarginAmt = 0 : sumRevenue = 0
             i = n
             For ii = n To .Rows - 1
                 cell1 = CStr(.RowData(ii))
                 If cell1 <> "T" Then
-                    nne = nne + ValFS(.Item(ii, 6))
-                    ne = ne + ValFS(.Item(ii, 7))
-                    ip = ip + ValFS(.Item(ii, 10))
+                    sumQty = sumQty + ValFS(.Item(ii, 6))
+                    sumMarginAmt = sumMarginAmt + ValFS(.Item(ii, 7))
+                    sumRevenue = sumRevenue + ValFS(.Item(ii, 10))
 
                 Else
-                    .Item(ii, 6) = nne
-                    .Item(ii, 7) = ne
-                    .Item(ii, 10) = ip
+                    .Item(ii, 6) = sumQty
+                    .Item(ii, 7) = sumMarginAmt
+                    .Item(ii, 10) = sumRevenue
 
                     .Item(ii, 15) = "100%"
 
                     For nrow1 = i To ii - 1
-                        tt1 = ValFS(.Item(nrow1, 10))
-                        If ip = 0 Then
+                        itemRevenue = ValFS(.Item(nrow1, 10))
+                        If sumRevenue = 0 Then
                             .Item(nrow1, 15) = "0%"
                         Else
-                            um1 = Int(CDbl(tt1 * 10000 / ip) + 0.5) / 100
+                            um1 = Int(CDbl(itemRevenue * 10000 / sumRevenue) + 0.5) / 100
                             .Item(nrow1, 15) = CStr(um1) + "%"
                         End If
                     Next
                     i = ii + 1
 
                     ' Reset so each category sums only its own rows.
-                    nne = 0 : ne = 0 : ip = 0
+                    sumQty = 0 : sumMarginAmt = 0 : sumRevenue = 0
                 End If
             Next
             ' Second pass skips "T" rows, so the grand total does not count subtotals twice.
-            nne = 0 : ne = 0 : ip = 0
+            sumQty = 0 : sumMarginAmt = 0 : sumRevenue = 0
             For ii = n To .Rows - 1
                 cell1 = CStr(.RowData(ii))
                 If cell1 <> "T" Then
-                    nne = nne + ValFS(.Item(ii, 6))
-                    ne = ne + ValFS(.Item(ii, 7))
-                    ip = ip + ValFS(.Item(ii, 10))
+                    sumQty = sumQty + ValFS(.Item(ii, 6))
+                    sumMarginAmt = sumMarginAmt + ValFS(.Item(ii, 7))
+                    sumRevenue = sumRevenue + ValFS(.Item(ii, 10))
                 End If
             Next
 
@@ -207,60 +207,60 @@ Partial Public Class frmMain
             ' grand total out.
             nrow2 = .Rows - 1
             .AddItem(vbTab + _T("總計", ""))
-            .Item(.Rows - 1, 6) = nne
-            .Item(.Rows - 1, 7) = ne
-            .Item(.Rows - 1, 10) = ip
+            .Item(.Rows - 1, 6) = sumQty
+            .Item(.Rows - 1, 7) = sumMarginAmt
+            .Item(.Rows - 1, 10) = sumRevenue
             ' Runs over dish, subtotal and grand total rows alike. Column 9 is margin divided by
             ' the row's revenue, column 8 is the row's share of all margin, and column 11 is its
             ' share of all revenue.
             For q = n To .Rows - 1
-                tc1 = ValFS(.Item(q, 6))
+                rowQty = ValFS(.Item(q, 6))
                 um1 = ValFS(.Item(q, 7))
-                nalign = ValFS(.Item(q, 10))
+                rowRevenue = ValFS(.Item(q, 10))
 
                 tm1 = 0
-                If nalign <> 0 Then
-                    tm1 = (Int((um1 * 10000) / nalign + 0.5)) / 100   ' 毛利率
+                If rowRevenue <> 0 Then
+                    tm1 = (Int((um1 * 10000) / rowRevenue + 0.5)) / 100   ' 毛利率
                 End If
                 .Item(q, 9) = CStr(tm1) + "%"
 
                 tm2 = 0
-                If ne <> 0 Then
-                    tm2 = (Int((um1 * 10000) / ne + 0.5)) / 100
+                If sumMarginAmt <> 0 Then
+                    tm2 = (Int((um1 * 10000) / sumMarginAmt + 0.5)) / 100
                 End If
                 .Item(q, 8) = CStr(tm2) + "%"
 
                 tm11 = 0
-                If ip <> 0 Then
-                    tm11 = (Int((nalign * 10000) / ip + 0.5)) / 100  ' 營業額占比
+                If sumRevenue <> 0 Then
+                    tm11 = (Int((rowRevenue * 10000) / sumRevenue + 0.5)) / 100  ' 營業額占比
                 End If
 
                 .Item(q, 11) = CStr(tm11) + "%"
 
-                If nTP = 0 Then
+                If nTableCount = 0 Then
                     .Item(q, 12) = 0
                 Else
-                    ' tc1 / nTP * 10000 / 10 gives sales per thousand tables, rounded to 0.1. For
-                    ' example, 12 sold over 400 tables gives 30.0.
-                    .Item(q, 12) = (Int(CDbl(tc1 / nTP * 10000) + 0.5) / 10)
+                    ' rowQty / nTableCount * 10000 / 10 gives sales per thousand tables, rounded to
+                    ' 0.1. For example, 12 sold over 400 tables gives 30.0.
+                    .Item(q, 12) = (Int(CDbl(rowQty / nTableCount * 10000) + 0.5) / 10)
                 End If
 
-                If nCheckNo = 0 Then
+                If nCheckCount = 0 Then
                     .Item(q, 13) = 0
                 Else
-                    .Item(q, 13) = (Int(CDbl(tc1 / nCheckNo * 10000) + 0.5) / 10)
+                    .Item(q, 13) = (Int(CDbl(rowQty / nCheckCount * 10000) + 0.5) / 10)
                 End If
 
                 If nCustT = 0 Then
                     .Item(q, 14) = 0
                 Else
-                    .Item(q, 14) = (Int(CDbl(tc1 / nCustT * 10000) + 0.5) / 10)
+                    .Item(q, 14) = (Int(CDbl(rowQty / nCustT * 10000) + 0.5) / 10)
                 End If
 
                 ' The day count includes both ends, so a one-day range gives 1.
                 totalDay = DateDiff("d", CVDate(txtDateB.Text), CVDate(txtDateE.Text), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
                 ' For example, 45 sold over 30 days gives 1.5 per day.
-                .Item(q, 16) = Int(CDbl(tc1 / totalDay * 10) + 0.5) / 10
+                .Item(q, 16) = Int(CDbl(rowQty / totalDay * 10) + 0.5) / 10
             Next
 
             ' 千次交易率
@@ -330,15 +330,15 @@ Partial Public Class frmMain
 
         Cursor = Cursors.Arrow
         mo.ShowForm(msMailTo)
-cmdChangeDB_Click_Exit:
+cmdPrint1_C_Click_Exit:
         ' Stops any error here from re-entering the handler while the button is restored.
         On Error Resume Next
         Cursor = Cursors.Arrow
         sender.visible = True
         Exit Sub
-cmdChangeDB_Click_Err:
+cmdPrint1_C_Click_Err:
         ErrorProc("cmdChangeDB_Click")
-        Resume cmdChangeDB_Click_Exit
+        Resume cmdPrint1_C_Click_Exit
     End Sub
 
 

@@ -12,13 +12,13 @@ Partial Public Class frmMain
         Dim lcHoliday As String = ""
         Dim lcStoreNo As String, lcHoliday1 As String = ""
         Dim lrsFits As FitsRS
-        Dim lsData As System.IO.StreamReader
+        Dim lReader As System.IO.StreamReader
         Dim i As Integer, j As Integer
         Dim iMonthTmp As Date
-        Dim fSale As Decimal, fCustCnt As Decimal, fCheckCount As Decimal, fInvoice As Decimal, fDishCount As Decimal
-        Dim fAvgDish As Decimal, fAvgPerson As Decimal
+        Dim fSale As Decimal, fCustCnt As Decimal, fCheckCount As Decimal, fInvoice As Decimal, fTableCount As Decimal
+        Dim fAvgTable As Decimal, fAvgPerson As Decimal
         Dim k As Integer, m As Integer
-        Dim fAddPer As Decimal, cAddPer As Decimal
+        Dim fPrevious As Decimal, fCurrent As Decimal, fGrowth As Decimal
         Dim iDay1 As Date, iDay2 As Date, iDay As Date
         Dim iWk As Integer
         Dim lcItem As String
@@ -33,9 +33,9 @@ Partial Public Class frmMain
         lcFN = App.Path & "\Holiday.txt"
         lcHoliday = ""
         If FileExists(lcFN) Then
-            lsData = New System.IO.StreamReader(lcFN, System.Text.Encoding.Default)
-            lcHoliday = lsData.ReadToEnd
-            lsData.Close()
+            lReader = New System.IO.StreamReader(lcFN, System.Text.Encoding.Default)
+            lcHoliday = lReader.ReadToEnd
+            lReader.Close()
             If lcHoliday <> "" Then
                 ' Each line of the file becomes one quoted SQL literal for an IN list, and
                 ' embedded quotes are doubled. For example, two lines A and B become 'A','B'.
@@ -94,13 +94,13 @@ Partial Public Class frmMain
                                 "    and opdate >= " & goFC.QuotDate(FormatFS(iMonth, "yyyy-MM-dd")) & _
                                 "    and opdate <= " & goFC.QuotDate(FormatFS(iDay2, "yyyy-MM-dd")) & ")"
                 lrsFits = goFC.Execute
-                fDishCount = ValFS(lrsFits("tblCount") & "")
-                .Item(.Rows - 1, 5) = fDishCount
-                If fDishCount <> 0 Then
+                fTableCount = ValFS(lrsFits("tblCount") & "")
+                .Item(.Rows - 1, 5) = fTableCount
+                If fTableCount <> 0 Then
                     ' The average is rounded half up to two decimals. For example, 1000 / 3 gives
                     ' 333.33. A month with no tables leaves these cells blank.
-                    fAvgDish = Int(((fSale / fDishCount) * 100) + 0.5) / 100
-                    .Item(.Rows - 1, 7) = fAvgDish
+                    fAvgTable = Int(((fSale / fTableCount) * 100) + 0.5) / 100
+                    .Item(.Rows - 1, 7) = fAvgTable
                 End If
 
 
@@ -112,8 +112,8 @@ Partial Public Class frmMain
                 fInvoice = ValFS(lrsFits("invCount") & "")
                 .Item(.Rows - 1, 9) = fInvoice
 
-                If fDishCount <> 0 Then
-                    fAvgPerson = Int(((fCustCnt / fDishCount) * 100) + 0.5) / 100
+                If fTableCount <> 0 Then
+                    fAvgPerson = Int(((fCustCnt / fTableCount) * 100) + 0.5) / 100
                     .Item(.Rows - 1, 11) = fAvgPerson
                 End If
 
@@ -127,13 +127,13 @@ Partial Public Class frmMain
             ' zero.
             For k = 4 To .Rows - 1
                 For m = 1 To .Cols - 1 Step 2
-                    fAddPer = ValFS(.Item(k - 1, m))
-                    cAddPer = ValFS(.Item(k, m))
-                    If fAddPer <> 0 Then
+                    fPrevious = ValFS(.Item(k - 1, m))
+                    fCurrent = ValFS(.Item(k, m))
+                    If fPrevious <> 0 Then
                         ' Growth is rounded half up to hundredths of a percent. For example, a
                         ' previous value of 200 and a current value of 250 give 25%.
-                        fAvgPerson = Int((((cAddPer - fAddPer) / fAddPer) * 10000) + 0.5) / 100
-                        .Item(k, m + 1) = fAvgPerson & "%"
+                        fGrowth = Int((((fCurrent - fPrevious) / fPrevious) * 10000) + 0.5) / 100
+                        .Item(k, m + 1) = fGrowth & "%"
                     End If
                 Next
             Next
@@ -196,10 +196,10 @@ ErrorHandler:
         Dim iMonth As Date
         Dim i As Integer, j As Integer
         Dim iMonthTmp As Date
-        Dim fSale As Decimal, fCustCnt As Decimal, fCheckCount As Decimal, fInvoice As Decimal, fDishCount As Decimal
-        Dim fAvgDish As Decimal, fAvgPerson As Decimal
+        Dim fSale As Decimal, fCustCnt As Decimal, fCheckCount As Decimal, fInvoice As Decimal, fTableCount As Decimal
+        Dim fAvgTable As Decimal, fAvgPerson As Decimal
         Dim k As Integer, m As Integer
-        Dim fAddPer As Decimal, cAddPer As Decimal
+        Dim fPrevious As Decimal, fCurrent As Decimal, fGrowth As Decimal
         Dim iDay1 As Date, iDay2 As Date, iDay As Date
         Dim iWk As Integer
         Dim lrsFits As FitsRS
@@ -253,11 +253,11 @@ ErrorHandler:
                     goFC.SQL = goFC.SQL & "    and not ( opdate in (" & psHoliday & "))"
                 End If
                 lrsFits = goFC.Execute
-                fDishCount = ValFS(lrsFits("tblCount") & "")
-                .Item(.Rows - 1, 5) = fDishCount
-                If fDishCount <> 0 Then
-                    fAvgDish = Int(((fSale / fDishCount) * 100) + 0.5) / 100
-                    .Item(.Rows - 1, 7) = fAvgDish
+                fTableCount = ValFS(lrsFits("tblCount") & "")
+                .Item(.Rows - 1, 5) = fTableCount
+                If fTableCount <> 0 Then
+                    fAvgTable = Int(((fSale / fTableCount) * 100) + 0.5) / 100
+                    .Item(.Rows - 1, 7) = fAvgTable
                 End If
 
 
@@ -274,8 +274,8 @@ ErrorHandler:
                 fInvoice = ValFS(lrsFits("invCount") & "")
                 .Item(.Rows - 1, 9) = fInvoice
 
-                If fDishCount <> 0 Then
-                    fAvgPerson = Int(((fCustCnt / fDishCount) * 100) + 0.5) / 100
+                If fTableCount <> 0 Then
+                    fAvgPerson = Int(((fCustCnt / fTableCount) * 100) + 0.5) / 100
                     .Item(.Rows - 1, 11) = fAvgPerson
                 End If
 
@@ -286,11 +286,11 @@ ErrorHandler:
             For k = i To .Rows - 1
                 ' This covers value columns 1 to 11, matching the 13-column header.
                 For m = 1 To 12 Step 2
-                    fAddPer = ValFS(.Item(k - 1, m))
-                    cAddPer = ValFS(.Item(k, m))
-                    If fAddPer <> 0 Then
-                        fAvgPerson = Int((((cAddPer - fAddPer) / fAddPer) * 10000) + 0.5) / 100
-                        .Item(k, m + 1) = fAvgPerson & "%"
+                    fPrevious = ValFS(.Item(k - 1, m))
+                    fCurrent = ValFS(.Item(k, m))
+                    If fPrevious <> 0 Then
+                        fGrowth = Int((((fCurrent - fPrevious) / fPrevious) * 10000) + 0.5) / 100
+                        .Item(k, m + 1) = fGrowth & "%"
                     End If
                 Next
             Next
@@ -370,13 +370,13 @@ errHand:
         Dim lcHoliday As String = ""
         Dim lcStoreNo As String, lcHoliday1 As String = ""
         Dim lrsFits As FitsRS
-        Dim lsData As System.IO.StreamReader
+        Dim lReader As System.IO.StreamReader
         Dim i As Integer, j As Integer
         Dim iMonthTmp As Date
         Dim fSale As Decimal, fCustCnt As Decimal, fCheckCount As Decimal, fInvoice As Decimal
-        Dim fAvgDish As Decimal, fAvgPerson As Decimal
+        Dim fAvgCheck As Decimal, fAvgPerson As Decimal
         Dim k As Integer, m As Integer
-        Dim fAddPer As Decimal, cAddPer As Decimal
+        Dim fPrevious As Decimal, fCurrent As Decimal, fGrowth As Decimal
         Dim iDay1 As Date, iDay2 As Date, iDay As Date
         Dim iWk As Integer
         Dim lcItem As String
@@ -388,9 +388,9 @@ errHand:
         lcFN = App.Path & "\Holiday.txt"
         lcHoliday = ""
         If FileExists(lcFN) Then
-            lsData = New System.IO.StreamReader(lcFN, System.Text.Encoding.Default)
-            lcHoliday = lsData.ReadToEnd
-            lsData.Close()
+            lReader = New System.IO.StreamReader(lcFN, System.Text.Encoding.Default)
+            lcHoliday = lReader.ReadToEnd
+            lReader.Close()
             If lcHoliday <> "" Then
                 lcHoliday = "'" & Replace(lcHoliday.Trim.Replace("'", "''"), vbCrLf, "','") & "'"
             End If
@@ -444,8 +444,8 @@ errHand:
                 .Item(.Rows - 1, 7) = fCheckCount
                 ' This is revenue per bill, left blank when there are no bills.
                 If fCheckCount <> 0 Then
-                    fAvgDish = Int(((fSale / fCheckCount) * 100) + 0.5) / 100
-                    .Item(.Rows - 1, 9) = fAvgDish
+                    fAvgCheck = Int(((fSale / fCheckCount) * 100) + 0.5) / 100
+                    .Item(.Rows - 1, 9) = fAvgCheck
                 End If
 
                 iMonth = iMonth.AddMonths(1)
@@ -454,11 +454,11 @@ errHand:
             Loop
             For k = 4 To .Rows - 1
                 For m = 1 To .Cols - 1 Step 2
-                    fAddPer = ValFS(.Item(k - 1, m))
-                    cAddPer = ValFS(.Item(k, m))
-                    If fAddPer <> 0 Then
-                        fAvgPerson = Int((((cAddPer - fAddPer) / fAddPer) * 10000) + 0.5) / 100
-                        .Item(k, m + 1) = fAvgPerson & "%"
+                    fPrevious = ValFS(.Item(k - 1, m))
+                    fCurrent = ValFS(.Item(k, m))
+                    If fPrevious <> 0 Then
+                        fGrowth = Int((((fCurrent - fPrevious) / fPrevious) * 10000) + 0.5) / 100
+                        .Item(k, m + 1) = fGrowth & "%"
                     End If
                 Next
             Next

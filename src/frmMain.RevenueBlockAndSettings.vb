@@ -14,9 +14,9 @@ Partial Public Class frmMain
         Dim dMonth As Date
         Dim i As Integer, iBegRow As Integer
         Dim dMonthE As Date
-        Dim lCheckCount1 As Decimal, lnSumAmt As Decimal, lnSumCust As Decimal
+        Dim lnCheckCount As Decimal, lnSumAmt As Decimal, lnSumCust As Decimal
         Dim lrsRpt As FitsRS
-        Dim lnAvgAmt As Decimal, lnAvgCust As Decimal
+        Dim lnAvgAmt As Decimal, lnAvgCheck As Decimal
         Dim iRow As Integer, iCol As Integer
         Dim lnNow, lnPrevious, lnRate As Decimal
         With pFm.fgRpt
@@ -74,12 +74,12 @@ Partial Public Class frmMain
                     goFC.SQL &= "    and not ( opdate in (" & psHoliday & "))"
                 End If
                 lrsRpt = goFC.Execute("", 0)
-                lCheckCount1 = ValFS(lrsRpt.Item("CheckCount") & "")
-                .Item(.Rows - 1, 7) = lCheckCount1
-                If lCheckCount1 <> 0 Then
+                lnCheckCount = ValFS(lrsRpt.Item("CheckCount") & "")
+                .Item(.Rows - 1, 7) = lnCheckCount
+                If lnCheckCount <> 0 Then
                     ' Sales come from m_check, but the divisor counts ocheck rows not marked 'X'.
-                    lnAvgCust = Int(lnSumAmt / lCheckCount1 * 100 + 0.5) / 100 '每人均消費元
-                    .Item(.Rows - 1, 9) = lnAvgCust
+                    lnAvgCheck = Int(lnSumAmt / lnCheckCount * 100 + 0.5) / 100 '每帳單平均消費
+                    .Item(.Rows - 1, 9) = lnAvgCheck
                 End If
                 dMonth = dMonth.AddMonths(1)
                 i += 1
@@ -177,12 +177,12 @@ ErrorHandler:
         ' A sum outside the Integer range makes CInt fail; the handler then leaves the result at
         ' 0.
         CalcItemQty = CInt(ValFS(lrs.Item("SumQty") & ""))
-cmdChangeDB_Exit:
+CalcItemQty_Exit:
         On Error Resume Next
         Exit Function
 ErrorHandler:
         ErrorProc("CalcItemQty")
-        Resume cmdChangeDB_Exit
+        Resume CalcItemQty_Exit
     End Function
 
 End Class
