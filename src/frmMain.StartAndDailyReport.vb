@@ -8,7 +8,7 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     Private Sub initForm()
-        On Error GoTo ERR_Renamed
+        On Error GoTo Form_Err
  
         '**************************************************************************************************
         Dim ToolTipControl1 As New ToolTip()
@@ -189,7 +189,7 @@ Partial Public Class frmMain
 Form_End:
         On Error Resume Next
         Exit Sub
-ERR_Renamed:
+Form_Err:
         ErrorProc("initForm")
         Resume Form_End
         Resume Next
@@ -272,7 +272,7 @@ ERR_Renamed:
         Dim pPayRecvAmt As Decimal
         Dim liI As Integer
 
-        On Error GoTo ERR_Renamed
+        On Error GoTo Form_Err
         If CheckQryDate(False) = False Then GoTo Form_End
         Me.Cursor = Cursors.WaitCursor
         ' The button stays hidden while the report builds so it cannot be clicked again. Form_End
@@ -393,7 +393,7 @@ Form_End:
         sender.visible = True
 
         Exit Sub
-ERR_Renamed:
+Form_Err:
         ErrorProc("cmdPrint_A_Click")
         Resume Form_End
         Resume Next
